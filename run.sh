@@ -16,7 +16,7 @@ export SAMM_CONEXION="Host=127.0.0.1;Port=$SAMM_PGPORT;Username=postgres;Databas
 
 build() {
   dotnet build samm.sln -c Release -nologo -v q
-  rm -rf site && mkdir -p site/bin
+  mkdir -p site && find site -mindepth 1 -maxdepth 1 ! -name archivos -exec rm -rf {} + && mkdir -p site/bin
   cp -r web/. site/
   find . -path ./site -prune -o -path ./tests -prune -o -path '*/bin/Release/*' -name '*.dll' -print | xargs -I{} cp {} site/bin/
   sed -i "s/@PGPORT@/$SAMM_PGPORT/" site/web.config
@@ -60,7 +60,7 @@ http {
   }
 }
 NGX
-  (cd "$top/site" && setsid fastcgi-mono-server4 /applications=/:"$top/site"/ /socket=tcp:127.0.0.1:$SAMM_FCGIPORT > "$data/fastcgi.log" 2>&1 & echo $! > "$data/fastcgi.pid")
+  (cd "$top/site" && setsid sh -c "echo \$\$ > '$data/fastcgi.pid'; exec fastcgi-mono-server4 /applications=/:'$top/site'/ /socket=tcp:127.0.0.1:$SAMM_FCGIPORT" > "$data/fastcgi.log" 2>&1 &)
   (setsid nginx -c "$data/nginx.conf" > "$data/nginx.log" 2>&1 &)
   for i in $(seq 1 120); do
     code=$(curl -s -o /dev/null -w '%{http_code}' "http://127.0.0.1:$SAMM_PORT/ejemplo.aspx" || true)
@@ -88,6 +88,7 @@ stop() {
 case "${1:-}" in
   db) db ;;
   build) build ;;
+  host) host ;;
   start) build; db; host ;;
   stop) stop ;;
   test)

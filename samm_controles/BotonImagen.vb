@@ -1,0 +1,8 @@
+Namespace controles
+
+    ''' <summary>The application's image button.</summary>
+    Public Class BotonImagen
+        Inherits ImageButton
+    End Class
+
+End Namespace

@@ -1,0 +1,20 @@
+Imports System.Web.UI
+
+Namespace samm_controles
+
+    ''' <summary>Links to the attachments of a record: the files of archivos/str_tabla/id.</summary>
+    Partial Public Class adjunto
+        Inherits UserControl
+
+        Protected WithEvents rpt_archivos As Repeater
+        Public str_nombre_tabla As String
+        Public str_tabla As String
+        Public int_id_documento As Integer
+
+        Public Sub s_enlazar(ByVal p_int_id As Integer)
+            rpt_archivos.DataSource = f_dtt_archivosXcarpeta("archivos/" & str_tabla & "/" & p_int_id)
+            rpt_archivos.DataBind()
+        End Sub
+    End Class
+
+End Namespace
