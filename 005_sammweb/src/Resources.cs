@@ -2,6 +2,7 @@
 // reads its key from App_GlobalResources at run time. Internal, seen by the VB projects, so that they
 // do not clash with the classes that ASP.NET generates from App_GlobalResources.
 [assembly: System.Runtime.CompilerServices.InternalsVisibleTo("sammcomponentes")]
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("samm_controles")]
 
 namespace Resources {
 
