@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Document states (doc_estadoTipoDocumento, by code per document type) and the moves between
 ''' them allowed per subtype (doc_estadoTipoDocumento_subtipodocumento: from id_estadoTipoDocumento
-''' to id_estadoTipoDocumento_siguiente; null subtype or role = any).
+''' to id_estadoTipoDocumento_siguiente; subtype or role 0/null = any).
 ''' </summary>
 Public Class Documento
 
@@ -29,9 +29,9 @@ Public Class Documento
     Public Shared Function f_dtt_estadosDocumentoActual(ByVal p_int_idDocumento As Integer, ByVal p_int_usuario As Integer, ByVal p_str_empresa As String, ByVal p_int_rol As Integer) As DataTable
         Dim t_lst_valores As New List(Of Object) From {p_int_idDocumento, p_int_rol}
         Return conexion.f_dtt_consultar("select distinct s.id, s.estadotipodocumento as ""estadoTipoDocumento"" from doc_documento d" &
-            " join doc_estadotipodocumento_subtipodocumento t on t.id_estadotipodocumento=d.id_estadotipodocumento and coalesce(t.id_subtipodocumento,d.id_subtipodocumento)=d.id_subtipodocumento" &
+            " join doc_estadotipodocumento_subtipodocumento t on t.id_estadotipodocumento=d.id_estadotipodocumento and coalesce(nullif(t.id_subtipodocumento,0),d.id_subtipodocumento)=d.id_subtipodocumento" &
             " join doc_estadotipodocumento s on s.id=t.id_estadotipodocumento_siguiente" &
-            " where d.id=@p0 and t.active=1 and s.active=1 and coalesce(t.id_perfil,@p1)=@p1" & Miscelanea.f_str_filtroEmpresa("t", p_str_empresa, t_lst_valores), "", t_lst_valores.ToArray())
+            " where d.id=@p0 and t.active=1 and s.active=1 and coalesce(nullif(t.id_perfil,0),@p1)=@p1" & Miscelanea.f_str_filtroEmpresa("t", p_str_empresa, t_lst_valores), "", t_lst_valores.ToArray())
     End Function
 
     ''' <summary>Whether the subtype is one of the pre-settlement subtypes listed in gen_config 'subtiposPreliquidacion' (ids joined by ",").</summary>

@@ -1,5 +1,12 @@
 Public Class Equipo
 
+    ''' <summary>The campaign's equipment (id, equipo), only those not yet attended when p_bol_pendientes; p_str_filtro: more conditions on e (equ_equipo) or c (equ_campana_equipo).</summary>
+    Public Shared Function f_dtt_equiposCampana(ByVal p_int_idCampana As Integer, ByVal p_bol_pendientes As Boolean, ByVal p_str_empresa As String, ByVal p_str_filtro As String) As DataTable
+        Dim t_lst_valores As New List(Of Object) From {p_int_idCampana, If(p_bol_pendientes, 0, 1)}
+        Return conexion.f_dtt_consultar("select e.id, e.equipo from equ_campana_equipo c join equ_equipo e on e.id=c.id_equipo where c.active=1 and e.active=1 and c.id_campana=@p0 and c.atendido<=@p1" &
+            Miscelanea.f_str_filtroEmpresa("c", p_str_empresa, t_lst_valores) & If(String.IsNullOrEmpty(p_str_filtro), "", " and (" & p_str_filtro & ")") & " order by e.equipo", "", t_lst_valores.ToArray())
+    End Function
+
     ''' <summary>
     ''' The checklist's attributes (cat_pruebaCheckList_atributo, by orden), each section's name row
     ''' (null cat_atributo_id_seccionAtributo) before its first attribute, and for each attribute
