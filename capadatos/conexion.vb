@@ -122,7 +122,7 @@ Namespace samm_datos
         ''' <summary>The label of one select item: its alias, or its column name; Nothing for "*".</summary>
         Private Shared Function f_str_nombreCampo(ByVal p_str_campo As String) As String
             Dim t_str_campo As String = p_str_campo.Trim()
-            Dim t_mat As Match = Regex.Match(t_str_campo, "\s+as\s+[\[""]?([\w.]+)[\]""]?$", RegexOptions.IgnoreCase)
+            Dim t_mat As Match = Regex.Match(t_str_campo, "\s+(?:as\s+)?[\[""]?([\w.]+)[\]""]?$", RegexOptions.IgnoreCase)
             If t_mat.Success Then Return t_mat.Groups(1).Value
             t_mat = Regex.Match(t_str_campo, "^(?:\w+\.)?[\[""]?([\w.]+)[\]""]?$")
             If t_mat.Success Then Return t_mat.Groups(1).Value

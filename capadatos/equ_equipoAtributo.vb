@@ -85,7 +85,7 @@ Namespace samm_datos
         End Property
 
         Public Shared Function f_dttequ_equipoAtributos(ByVal p_str_where As String, ByVal p_str_orden As String, ByVal p_str_campos As String, ByVal p_str_empresa As String) As DataTable
-            Return f_dtt_consultar("equ_equipoatributo", p_str_where, p_str_orden, p_str_campos, p_str_empresa)
+            Return f_dtt_consultar("v_equ_equipoatributo", p_str_where, p_str_orden, p_str_campos, p_str_empresa)
         End Function
 
         Public Shared Overloads Function f_strActivarXID(ByVal p_obj_id As Object, ByVal p_obj_activo As Object, ByVal p_int_usuario As Integer, ByVal p_obj_transaccion As Object) As String
