@@ -22,13 +22,13 @@ Public Class Equipo
             " from cat_pruebachecklist_atributo l join cat_atributo t on t.id=l.id_atributo where l.active=1 and t.active=1 and l.id_pruebachecklist=@p0" &
             Miscelanea.f_str_filtroEmpresa("t", p_str_empresa, t_lst_valores) & ")" &
             " select id, id_atributo, atributo, ""cat_atributo_id_seccionAtributo"", ""cat_atributo_id_tipoAtributo"", valor, ""fechaToma"", id_opcionatributo, id_reporte from (" &
-            "select min(e.id) as id as id, a.id_atributo, a.atributo, coalesce(a.id_seccionatributo,0) as ""cat_atributo_id_seccionAtributo"", a.id_tipoatributo as ""cat_atributo_id_tipoAtributo""," &
+            "select min(e.id) as id, a.id_atributo, a.atributo, coalesce(a.id_seccionatributo,0) as ""cat_atributo_id_seccionAtributo"", a.id_tipoatributo as ""cat_atributo_id_tipoAtributo""," &
             " case when count(e.id)=0 then '' when a.id_tipoatributo=5 then string_agg(e.id_opcionatributo::text,'||' order by e.id)||'&&'||coalesce(max(e.equipoatributo),'') else coalesce(max(e.equipoatributo),'') end as valor," &
             " max(e.fecha_ff) as ""fechaToma"", coalesce(max(e.id_opcionatributo),0) as id_opcionatributo, @p3 as id_reporte, a.orden_seccion, 1 as fila, a.orden" &
             " from a left join equ_equipoatributo e on e.id_atributo=a.id_atributo and e.active=1 and e.id_pruebachecklist=@p0 and e.id_equipo=@p1 and e.""id_documento.ot""=@p2 and coalesce(e.id_reportetecnico,0)=@p3" &
             " group by a.id_atributo, a.atributo, a.id_seccionatributo, a.id_tipoatributo, a.orden_seccion, a.orden" &
             " union all select distinct null::integer, null::integer, s.seccionatributo, null::integer, null::integer, '', null::timestamp, 0, @p3, a.orden_seccion, 0, 0" &
-            " from a join cat_seccionatributo s on s.id=a.id_seccionatributo x" &
+            " from a join cat_seccionatributo s on s.id=a.id_seccionatributo) x" &
             " order by orden_seccion, fila, orden", "", t_lst_valores.ToArray())
     End Function
 

@@ -1,3 +1,4 @@
+SET client_min_messages = warning;
 -- Tables of samm_logica's rules (checklists, permissions, document states, campaigns, faults).
 -- IF NOT EXISTS: 01_datos.sql may already hold some of them.
 
