@@ -18,7 +18,7 @@ Public Class controles_gen_inc_fallasConfiguradas
 
         ' The company filter applies only when gen_familia is multi-company; otherwise "" means no
         ' filter.
-        l_dtt_fallas = equ_familia_falla.f_dttequ_familia_fallas("id_familia=" & p_int_idRegistro, "", "equ_falla_falla, equ_falla_falla_codigo, equ_falla_procedimiento", IIf(f_bol_tablaMultiempresa("gen_familia"), web.f_str_empresaActual, ""))
+        l_dtt_fallas = equ_familia_falla.f_dttequ_familia_fallas("id_familia=" & p_int_idRegistro, "equ_falla_falla, equ_falla_falla_codigo, equ_falla_procedimiento", "equ_falla_falla, equ_falla_falla_codigo, equ_falla_procedimiento", IIf(f_bol_tablaMultiempresa("gen_familia"), web.f_str_empresaActual, ""))
         web.f_colV_nombreColumnas(l_dtt_fallas.Columns, "gen_familia")
 
         grd_fallas.DataSource = l_dtt_fallas
