@@ -321,6 +321,7 @@ Partial Class controles_doc_buscarDocumentos
             Return l_str_filtro
 
         ElseIf l_doc_subtipoDoc.a_int_id_tipoDocumento = 2 Or l_doc_subtipoDoc.a_int_id_tipoDocumento = 4 And Documento.f_bol_esPreliquidacion(l_doc_subtipoDoc, f_str_empresaActual("gen_config")) = False Then
+            hyp_OT.Visible = (l_doc_subtipoDoc.a_int_id_tipoDocumento = 2)
             If l_doc_subtipoDoc.a_int_id_tipoDocumento = 4 Then
                 lbl_cerrarCotizacion.Visible = True
             End If
