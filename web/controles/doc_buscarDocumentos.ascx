@@ -7,6 +7,8 @@
         base.OnLoad(e);
         if (!IsPostBack) { bus_subtipo_documento.s_enlazar(); bus_tercero_cliente.s_enlazar(); }
     }
+    // Relative links (hyp_OT's "../../forms/doc/...") are written from the control's own folder, controles/doc/.
+    public override string TemplateSourceDirectory { get { return VirtualPathUtility.ToAbsolute("~/controles/doc"); } }
 </script>
 <script type="text/javascript">
 function deshabilitarBoton(t, b) { var o = document.getElementById(b); if (o) o.disabled = true; }
