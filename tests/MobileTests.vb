@@ -11,7 +11,9 @@ Public Class MobileTests
             f_obj_sql("insert into equ_familia_falla (id_familia,id_falla) values (@p0,@p1)", t_int_fam, t_int_f)
         Next
         Dim t_int_eq As Integer = If(p_bol_equipo, f_obj_sql("with c as (insert into ""cat_catalogo.equipo"" (id_familia) values (@p0) returning id) insert into equ_equipo (""id_catalogo.equipo"") select id from c returning id", t_int_fam), 0)
-        Dim t_int_ot As Integer = f_obj_sql("with t as (insert into ter_tercero (tercero) values ('Minera Andina') returning id) insert into doc_documento (prefijo,documento_numero,id_tercero_cliente) select 'OTM',4521,id from t returning id")
+        ' The work order shares its id with its document: an id that neither table's sequence will give again.
+        Dim t_int_ot As Integer = f_obj_sql("select greatest(setval('doc_documento_id_seq', g), setval('""doc_documento.ot_id_seq""', g)) from (select greatest(nextval('doc_documento_id_seq'), nextval('""doc_documento.ot_id_seq""')) g) x")
+        f_obj_sql("with t as (insert into ter_tercero (tercero) values ('Minera Andina') returning id) insert into doc_documento (id,prefijo,documento_numero,id_tercero_cliente) select @p0,'OTM',4521,id from t", t_int_ot)
         f_obj_sql("insert into ""doc_documento.ot"" (id,id_equipo) values (@p0,@p1)", t_int_ot, t_int_eq)
         Dim t_int_rep As Integer = f_obj_sql("insert into ort_reportetecnico (eid) values (1) returning id")
         f_obj_sql("insert into ort_programacion (eid,id_reportetecnico,""id_documento.ot"") values (1,@p0,@p1)", t_int_rep, t_int_ot)

@@ -22,6 +22,8 @@ Public Class ServiciosTests
         For Each t_int_byte As Integer In {7, 9}
             Dim t_int_id As Integer = f_obj_sql("insert into ort_reportetecnico (eid) values (1) returning id")
             Dim t_byV As Byte() = {137, 80, 78, 71, CByte(t_int_byte)}
+            ' The site keeps attachments across rebuilds, the database starts afresh: an old folder of this id goes.
+            If Directory.Exists(Path.Combine(t_str_sitio, t_int_id.ToString())) Then Directory.Delete(Path.Combine(t_str_sitio, t_int_id.ToString()), True)
             Dim t_xdoc = f_xdoc_soap("firma.asmx", "http://samm.com/", "f_str_firmarObjeto", "<p_by_adjuntos>" & Convert.ToBase64String(t_byV) &
                 "</p_by_adjuntos><p_str_tabla>ort_reportetecnico</p_str_tabla><p_int_idObjeto>" & t_int_id & "</p_int_idObjeto><p_int_usuario>1</p_int_usuario>")
             Assert.Equal("", t_xdoc.Descendants(XName.Get("f_str_firmarObjetoResult", "http://samm.com/")).Single().Value)
