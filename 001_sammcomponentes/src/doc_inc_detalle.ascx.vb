@@ -124,6 +124,9 @@ Partial Class controles_doc_inc_detalle
 
 
         'proceso para ubicar posterior a la enlace, para que despliege los link
+        Dim t_dtt_orden As DataTable = t_dtt_detalle.Clone()
+        For Each t_dtr As DataRow In m_dtt_tableFinal.Rows : t_dtt_orden.ImportRow(t_dtt_detalle.Select("id=" & t_dtr("id"))(0)) : Next
+        t_dtt_detalle = t_dtt_orden
         If t_dtt_detalle.Rows.Count > 0 Then
             Dim t_int_filas As Integer = 0
             For Each t_grdr_fila As GridViewRow In grd_items.Rows

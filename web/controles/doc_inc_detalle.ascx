@@ -1,5 +1,4 @@
 <%@ Control Language="C#" AutoEventWireup="false" Inherits="samm_componentes.controles_doc_inc_detalle" %>
-<%@ Register TagPrefix="samm" Namespace="controles" Assembly="samm_controles" %>
 <%@ Register TagPrefix="samm" TagName="adjunto" Src="~/controles/adjunto.ascx" %>
 <script type="text/javascript">
 function s_mostrarBocadillo(e, html) { var b = document.getElementById('bocadillo'); b.innerHTML = html; b.style.left = e.pageX + 'px'; b.style.top = e.pageY + 'px'; b.style.display = 'block'; }
