@@ -2,7 +2,7 @@ Imports System.Web.UI
 
 Namespace samm_controles
 
-    ''' <summary>Links to the attachments of a record: the files of archivos/str_tabla/id.</summary>
+    ''' <summary>Links to the attachments of a record: the files of archivos/str_tabla/int_id_documento (s_enlazar gets the id of the document holding it).</summary>
     Partial Public Class adjunto
         Inherits UserControl
 
@@ -12,7 +12,7 @@ Namespace samm_controles
         Public int_id_documento As Integer
 
         Public Sub s_enlazar(ByVal p_int_id As Integer)
-            rpt_archivos.DataSource = f_dtt_archivosXcarpeta("archivos/" & str_tabla & "/" & p_int_id)
+            rpt_archivos.DataSource = f_dtt_archivosXcarpeta("archivos/" & str_tabla & "/" & int_id_documento)
             rpt_archivos.DataBind()
         End Sub
     End Class
