@@ -4,7 +4,7 @@ Imports Xunit
 ''' <summary>mobile/mob_app_rep_3.aspx: the faults of a technical report.</summary>
 Public Class MobileTests
 
-    ''' <summary>A report of a work order (with equipment of a family holding p_intV_familia) of company 1; its faults stored.</summary>
+    ''' <summary>A report of company 1 on a work order (equipment of a family of p_intV_familia, or none) with its faults.</summary>
     Private Shared Function f_int_reporte(ByVal p_bol_equipo As Boolean, ByVal p_intV_familia() As Integer, ByVal ParamArray p_intV_fallas() As Integer) As Integer
         Dim t_int_fam As Integer = f_obj_sql("select coalesce(max(id_familia),0)+1 from equ_familia_falla")
         For Each t_int_f In p_intV_familia
@@ -32,6 +32,11 @@ Public Class MobileTests
         Return p_web.f_nod("cblFallas")?.Descendants("input").FirstOrDefault(Function(n) n.GetAttributeValue("value", "") = p_int_falla.ToString())
     End Function
 
+    Private Shared Sub s_marcar(ByVal p_web As Web, ByVal p_int_falla As Integer, ByVal p_bol As Boolean)
+        Dim t_str As String = f_nod_falla(p_web, p_int_falla).GetAttributeValue("name", "")
+        If p_bol Then p_web.s_poner(t_str, p_int_falla.ToString()) Else p_web.s_quitar(t_str)
+    End Sub
+
     Private Shared Sub s_aceptar(ByVal p_web As Web, ByVal p_str_destino As String)
         Dim t_exc = Assert.Throws(Of HttpRequestException)(Function() p_web.f_str_clic("btnAceptar"))
         Assert.Contains("/mobile/" & p_str_destino, t_exc.Message)
@@ -49,14 +54,14 @@ Public Class MobileTests
         Assert.False(f_nod_falla(t_web, t_intV_f(1)).Attributes.Contains("checked"))
         Assert.Null(f_nod_falla(t_web, t_intV_f(2)))
         ' Swap the ticks, then "all faults": saved, and every fault listed.
-        t_web.s_quitar(f_nod_falla(t_web, t_intV_f(0)).GetAttributeValue("name", ""))
-        t_web.s_poner(f_nod_falla(t_web, t_intV_f(1)).GetAttributeValue("name", ""), t_intV_f(1).ToString())
+        s_marcar(t_web, t_intV_f(0), False)
+        s_marcar(t_web, t_intV_f(1), True)
         t_web.s_poner("chb_fallas", "on")
         t_web.f_str_evento("chb_fallas")
         Assert.Equal(t_intV_f(1).ToString(), f_str_fallas(t_int_rep, 1))
         Assert.Equal(t_intV_f(0).ToString(), f_str_fallas(t_int_rep, 0))
         Assert.True(f_nod_falla(t_web, t_intV_f(1)).Attributes.Contains("checked"))
-        t_web.s_poner(f_nod_falla(t_web, t_intV_f(2)).GetAttributeValue("name", ""), t_intV_f(2).ToString())
+        s_marcar(t_web, t_intV_f(2), True)
         s_aceptar(t_web, "rep_5.aspx?r=" & t_int_rep)
         Assert.Equal(t_intV_f(1) & "," & t_intV_f(2), f_str_fallas(t_int_rep, 1))
     End Sub
@@ -68,7 +73,7 @@ Public Class MobileTests
         Dim t_web As New Web()
         t_web.f_str_abrir("mobile/mob_app_rep_3.aspx?r=" & t_int_rep)
         Assert.True(t_web.f_nod("chb_fallas").Attributes.Contains("checked"))
-        t_web.s_poner(f_nod_falla(t_web, t_int_f).GetAttributeValue("name", ""), t_int_f.ToString())
+        s_marcar(t_web, t_int_f, True)
         s_aceptar(t_web, "rep_4.aspx?r=" & t_int_rep)
         Assert.Equal(t_int_f.ToString(), f_str_fallas(t_int_rep, 1))
         t_web.f_str_abrir("mobile/mob_app_rep_3.aspx")
