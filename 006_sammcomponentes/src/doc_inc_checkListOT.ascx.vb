@@ -129,13 +129,14 @@ Partial Class controles_doc_inc_checkListOT
     Protected Sub drp_check_SelectedIndexChanged(sender As Object, e As EventArgs) Handles drp_check.SelectedIndexChanged
         ' The "0" prompt item is ignored and leaves the grid as it is.
         If drp_check.SelectedValue > 0 Then
+            s_asignarListaOT()
             s_enlazarAtributos()
         End If
 
     End Sub
     Private Sub s_asignarListaOT()
         Dim _mensaje As String
-        Dim _dtt = capadatos.samm_datos.doc_documento_ot_pruebaCheckList.f_dttdoc_documento_ot_pruebaCheckListes("[id_documento.ot]=" & a_int_idRegistro & " and id_pruebaCheckList=" & m_int_idCheck, "", "id", web.f_str_empresaActual("doc_documento.ot"))
+        Dim _dtt = capadatos.samm_datos.doc_documento_ot_pruebaCheckList.f_dttdoc_documento_ot_pruebaCheckListes("[id_documento.ot]=" & m_int_idDocumento & " and id_pruebaCheckList=" & drp_check.SelectedValue, "", "id", web.f_str_empresaActual("doc_documento.ot"))
         If _dtt.Rows.Count > 0 Then
             capadatos.samm_datos.doc_documento_ot_pruebaCheckList.f_strActivarXID(_dtt.Rows(0).Item("id"), True, web.f_int_usuarioActual(), Nothing)
         Else
@@ -181,6 +182,7 @@ Partial Class controles_doc_inc_checkListOT
         If a_int_idRegistro > 0 Then
             s_inicializarControles()
             s_enlazarListas()
+            gri_check.s_enlazar(capadatos.samm_datos.doc_documento_ot_pruebaCheckList.f_dttdoc_documento_ot_pruebaCheckListes("active=1 and [id_documento.ot]=" & m_int_idDocumento, "", "id, id_pruebaCheckList,cat_pruebaCheckList_pruebaCheckList", web.f_str_empresaActual("doc_documento.ot")), False)
             s_enlazarAtributos()
         End If
     End Sub

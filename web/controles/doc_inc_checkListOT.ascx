@@ -36,7 +36,7 @@ function CopiarFechas(chk, txt, ids) {
           <asp:CheckBoxList ID="chbValores" runat="server" Visible="false" RepeatDirection="Horizontal" />
           <asp:TextBox ID="txtDescList" runat="server" Visible="false" />
           <asp:TextBox ID="txtValorNumerico" runat="server" Visible="false" />
-          <ajax:FilteredTextBoxExtender ID="ftbValorNumerico" runat="server" TargetControlID="txtValorNumerico" />
+          <ajax:FilteredTextBoxExtender ID="ftbValorNumerico" runat="server" TargetControlID="txtValorNumerico" FilterType="Numbers, Custom" />
           <uc:fecha ID="fecValor" runat="server" Visible="false" />
           <asp:HyperLink ID="archivo_link" runat="server" Visible="false" Target="_blank" /></td>
         <td id="td_tomaDato" runat="server"><uc:fecha ID="fecTomaDato" runat="server" /></td>

@@ -30,7 +30,7 @@
           <asp:CheckBoxList ID="chbValores" runat="server" Visible="false" RepeatDirection="Horizontal" />
           <asp:TextBox ID="txtDescList" runat="server" Visible="false" />
           <asp:TextBox ID="txtValorNumerico" runat="server" Visible="false" />
-          <ajax:FilteredTextBoxExtender ID="ftbValorNumerico" runat="server" TargetControlID="txtValorNumerico" />
+          <ajax:FilteredTextBoxExtender ID="ftbValorNumerico" runat="server" TargetControlID="txtValorNumerico" FilterType="Numbers, Custom" />
           <uc:fecha ID="fecValor" runat="server" Visible="false" />
           <uc:texto ID="txt_largo" runat="server" Visible="false" /></td>
         <td id="td_tomaDato" runat="server"><uc:fecha ID="fecTomaDato" runat="server" /></td>
