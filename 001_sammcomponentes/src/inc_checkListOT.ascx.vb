@@ -45,7 +45,7 @@ Partial Class controles_doc_inc_checkListOT
         s_seleccionarListdeGrilla()
     End Sub
     Private Sub s_seleccionarListdeGrilla()
-        Dim cntControl As samm_controles.fechaAvanzada
+        Dim cntControl As samm_controles.controles_general_fechaAvanzada
         Dim idcheck As Integer
         Dim strGuiones As String = ""
         Dim ofs As New samm_logica.Seguridad
@@ -88,7 +88,7 @@ Partial Class controles_doc_inc_checkListOT
             dtlDatos.DataBind()
 
             For Each dat_row In dtlDatos.Rows
-                cntControl = CType(dat_row.FindControl("fecTomaDato"), samm_controles.fechaAvanzada)
+                cntControl = CType(dat_row.FindControl("fecTomaDato"), samm_controles.controles_general_fechaAvanzada)
                 If cntControl IsNot Nothing Then
                     txt_fecha = CType(cntControl.FindControl("txt_fecha"), TextBox)
                     txt_fecha.Attributes.Add("placeholder", web.f_str_textoDesdeArchivoRecurso("res_etiquetas_doc", "ph_fecha"))

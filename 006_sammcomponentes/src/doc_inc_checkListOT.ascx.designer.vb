@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Partial Public Class controles_doc_inc_checkListOT
+Partial Public Class controles_doc_inc_checkListOT_reporte
 
     '''<summary>
     '''lbl_check control.

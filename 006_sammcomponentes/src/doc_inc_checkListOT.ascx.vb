@@ -2,8 +2,8 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports samm_web
 
-Partial Class controles_doc_inc_checkListOT
-    Inherits samm_componentes.Componente
+Partial Class controles_doc_inc_checkListOT_reporte
+    Inherits samm_web.Componente
 
 
 #Region "Propiedades"
@@ -73,13 +73,13 @@ Partial Class controles_doc_inc_checkListOT
     End Sub
 
     Private Sub s_seleccionarListdeGrilla(t_idCheck As Integer)
-        Dim _fec As samm_controles.fechaAvanzada
+        Dim _fec As samm_controles.controles_general_fechaAvanzada
         Dim _seguridad As New samm_logica.Seguridad
         _seguridad.s_setPermisos(web.f_str_rolActual())
         If t_idCheck > 0 Then
 
             ' A newly shown checklist starts with the copy date cleared and unchecked.
-            CType(FechaCopia, samm_controles.fechaAvanzada).FechaSeleccionada = Nothing
+            CType(FechaCopia, samm_controles.controles_general_fechaAvanzada).FechaSeleccionada = Nothing
             chb_fechas.Checked = False
             Dim _dtt As DataTable = samm_logica.Equipo.f_dtt_atributosCheckList(m_int_idCheck, web.f_str_empresaActual("cat_atributo"), m_int_idEquipo, m_int_idDocumento, a_int_idRegistro, TriState.UseDefault)
             ' DataKeyNames must be "id": f_str_guardarDato reads the row's DataKeys to choose
@@ -90,7 +90,7 @@ Partial Class controles_doc_inc_checkListOT
             Dim _txt_fecha As TextBox
             ' Placeholders can only be set after DataBind has created the rows.
             For Each fila As GridViewRow In dtlDatos.Rows
-                _fec = CType(fila.FindControl("fecTomaDato"), samm_controles.fechaAvanzada)
+                _fec = CType(fila.FindControl("fecTomaDato"), samm_controles.controles_general_fechaAvanzada)
                 If _fec IsNot Nothing Then
                     _txt_fecha = CType(_fec.FindControl("txt_fecha"), TextBox)
                     _txt_fecha.Attributes.Add("placeholder", web.f_str_textoDesdeArchivoRecurso("res_etiquetas_doc", "ph_fecha"))
