@@ -262,6 +262,7 @@ Partial Class controles_doc_inc_checkListOT_reporte
                     _objeto.a_int_id_documento_ot = m_int_idDocumento
                     _objeto.a_int_id_pruebaCheckList = p_int_check
                     _objeto.a_int_id_reporteTecnico = a_int_idRegistro
+                    _objeto.a_str_equipoAtributo = p_str_text
                     lbl_mensaje.Text += _objeto.f_strInsertar(web.f_str_licencia(True), web.f_str_empresaActual("equ_equipo"), Nothing)
 
                 Else

@@ -14,7 +14,7 @@
     <cc:BotonImagen ID="btiImprimir" runat="server" ImageUrl="~/imagenes/imprimir.png" CausesValidation="false" />
     <asp:CheckBox ID="chb_fechas" runat="server" /> <uc:fecha ID="FechaCopia" runat="server" /></td></tr>
 </table>
-<asp:GridView ID="dtlDatos" runat="server" AutoGenerateColumns="false" ShowHeader="false" GridLines="None">
+<asp:GridView ID="dtlDatos" runat="server" ClientIDMode="AutoID" AutoGenerateColumns="false" ShowHeader="false" GridLines="None">
   <Columns><asp:TemplateField><ItemTemplate>
     <table width="100%">
       <tr id="trSeccion" runat="server" visible="false"><td colspan="3"><hr /></td></tr>
