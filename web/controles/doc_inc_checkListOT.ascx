@@ -10,6 +10,11 @@ function CopiarFechas(chk, txt, ids) {
   for (var i = 0; i < ids.length; i++) document.getElementById(ids[i]).value = v;
 }
 </script>
+<script runat="server">
+    // Mono writes the writer's indentation into a textarea's text (long text values); render without it.
+    class EscritorSinSangria : HtmlTextWriter { public EscritorSinSangria(System.IO.TextWriter w) : base(w) { } protected override void OutputTabs() { } }
+    protected override void Render(HtmlTextWriter w) { base.Render(new EscritorSinSangria(w.InnerWriter)); }
+</script>
 <table>
   <tr><td><asp:Label ID="lbl_check" runat="server" CssClass="lbl" /></td>
     <td><asp:DropDownList ID="drp_check" runat="server" AutoPostBack="true" DataTextField="lista" DataValueField="id" />

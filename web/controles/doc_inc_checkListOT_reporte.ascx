@@ -4,6 +4,11 @@
 <%@ Register TagPrefix="uc" TagName="fecha" Src="~/controles/general_fechaAvanzada.ascx" %>
 <%@ Register TagPrefix="cc" Namespace="controles" Assembly="samm_controles" %>
 <%@ Register TagPrefix="ajax" Namespace="AjaxControlToolkit" Assembly="stubs" %>
+<script runat="server">
+    // Mono writes the writer's indentation into a textarea's text (long text values); render without it.
+    class EscritorSinSangria : HtmlTextWriter { public EscritorSinSangria(System.IO.TextWriter w) : base(w) { } protected override void OutputTabs() { } }
+    protected override void Render(HtmlTextWriter w) { base.Render(new EscritorSinSangria(w.InnerWriter)); }
+</script>
 <table>
   <tr><td><asp:Label ID="lbl_check" runat="server" CssClass="lbl" /></td>
     <td><asp:DropDownList ID="drp_check" runat="server" AutoPostBack="true" DataTextField="lista" DataValueField="id" />
