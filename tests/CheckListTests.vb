@@ -1,0 +1,126 @@
+Imports Xunit
+
+''' <summary>The two checklist controls through the example page: 001 on a work order, 006 on a technical report.</summary>
+Public Class CheckListTests
+
+    ' A work order, equipment, report and suggested list, all with id p: section "Motor" holding text (p+1),
+    ' number (p+2), option (p+4; options p+1, p+2) and multiple options (p+5; options p+3, p+4); long text (p+6).
+    Private Shared Sub s_datos(ByVal p As Integer)
+        f_obj_sql("insert into ""cat_catalogo.equipo""(id,eid) values (@p0,1); insert into equ_equipo(id,eid,""id_catalogo.equipo"") values (@p0,1,@p0);" &
+            "insert into doc_documento(id,eid,id_tipodocumento) values (@p0,1,2); insert into ""doc_documento.ot""(id,eid,id_equipo) values (@p0,1,@p0);" &
+            "insert into cat_pruebachecklist(id,eid,pruebachecklist) values (@p0,1,'Lista'||@p0); insert into ""cat_catalogo.equipo_pruebachecklist""(eid,""id_catalogo.equipo"",id_pruebachecklist) values (1,@p0,@p0);" &
+            "insert into cat_seccionatributo(id,eid,seccionatributo) values (@p0,1,'Motor'); insert into cat_atributo(id,eid,atributo,id_tipoatributo,id_seccionatributo) values" &
+            " (@p0+1,1,'Texto',1,@p0),(@p0+2,1,'Numero',2,@p0),(@p0+4,1,'Estado',4,@p0),(@p0+5,1,'Fallas',5,@p0),(@p0+6,1,'Notas',6,null);" &
+            "insert into cat_pruebachecklist_atributo(eid,id_pruebachecklist,id_atributo,orden) select 1,@p0,id,id from cat_atributo where id between @p0+1 and @p0+6;" &
+            "insert into equ_opcionatributo(id,eid,opcionatributo,id_atributo,orden) values (@p0+1,1,'Bueno',@p0+4,1),(@p0+2,1,'Malo',@p0+4,2),(@p0+3,1,'Ruido',@p0+5,1),(@p0+4,1,'Fuga',@p0+5,2);" &
+            "insert into ort_reportetecnico(id,eid) values (@p0,1); insert into ort_programacion(eid,id_reportetecnico,id_tipoprogramacion,""id_documento.ot"") values (1,@p0,6,@p0)", p)
+    End Sub
+
+    Private Shared Function f_int(ByVal p_str_sql As String, ByVal ParamArray p_obj() As Object) As Integer
+        Return CInt(f_obj_sql(p_str_sql, p_obj))
+    End Function
+
+    ' Fills every type, ticks both options, saves; then shows them again and unticks the second option.
+    Private Shared Sub s_llenarYGuardar(ByVal w As Web, ByVal p As Integer, ByVal p_str_largo As String)
+        Dim f = "ctl$dtlDatos$ctl0"
+        w.s_clic("ctl$btiAceptar", f & "2$txtValor=Hola", f & "3$txtValorNumerico=3,5", f & "4$drpValor=" & (p + 2), f & "4$txtDescList=ajustar",
+                   f & "5$chbValores$0=" & (p + 3), f & "5$chbValores$1=" & (p + 4), f & "5$txtDescList=leve", f & "6$" & p_str_largo & "=larga", f & "2$fecTomaDato$txt_fecha=01/02/2024")
+        Assert.Equal(6, f_int("select count(*) from equ_equipoatributo where active=1 and ""id_documento.ot""=@p0 and coalesce(equipoatributo,'') in ('Hola','3,5','ajustar','leve','larga')", p))
+        For Each t_str In {"value=""Hola""", "value=""3,5""", "selected=""selected"" value=""" & (p + 2), "checked=""checked"" value=""" & (p + 4), "value=""leve""", ">" & vbCrLf & "larga</textarea>", "Motor"}
+            Assert.Contains(t_str, w.a_str_html)
+        Next
+        w.s_clic("ctl$btiAceptar", f & "5$chbValores$1=")
+        Assert.Equal(0, f_int("select active from equ_equipoatributo where id_opcionatributo=@p0 and id_atributo=@p1", p + 4, p + 5))
+    End Sub
+
+    <Fact>
+    Public Sub OrdenDeTrabajo()
+        Const p = 710000
+        s_datos(p)
+        f_obj_sql("insert into equ_equipoatributo(eid,id_atributo,id_equipo,""id_documento.ot"",id_pruebachecklist,id_reportetecnico) values (1,@p0+1,@p0,@p0,@p0,@p0)", p)
+        Dim w As New Web("doc_inc_checkListOT&id=" & p)
+        Assert.Contains("Lista" & p & "</option>", w.a_str_html)
+        w.s_enviar("ctl$drp_check", "", "ctl$drp_check=" & p)
+        Dim t_int_enlace = f_int("select id from ""doc_documento.ot_pruebachecklist"" where active=1 and ""id_documento.ot""=@p0", p)
+        w.s_enviar("ctl$gri_check$grd_datos", "Select$0")
+        Assert.Contains("popup_ventanaNuevo(&#39;doc_documento_ot&#39;,&#39;imp&#39;,null,null,&#39;&amp;id=" & p, w.a_str_html)
+        Assert.Contains("ort_reporteTecnico.aspx?n=8&id=" & p & "'", w.a_str_html)
+        s_llenarYGuardar(w, p, "txtValor")
+        w.s_clic("ctl$bti_eliminar")
+        Assert.Equal(0, f_int("select active from ""doc_documento.ot_pruebachecklist"" where id=@p0", t_int_enlace))
+        Assert.Equal(0, f_int("select count(*) from equ_equipoatributo where active=1 and ""id_documento.ot""=@p0 and id_reportetecnico=0", p))
+    End Sub
+
+    <Fact>
+    Public Sub ReporteTecnico()
+        Const p = 720000
+        s_datos(p)
+        Dim w As New Web("doc_inc_checkListOT_reporte&id=" & p)
+        w.s_enviar("ctl$drp_check", "", "ctl$drp_check=" & p)
+        Assert.Equal(1, f_int("select count(*) from ""doc_documento.ot_pruebachecklist"" where active=1 and ""id_documento.ot""=@p0 and id_pruebachecklist=@p0", p))
+        s_llenarYGuardar(w, p, "txt_largo$txt_texto")
+        Assert.Equal(6, f_int("select count(*) from equ_equipoatributo where id_reportetecnico=@p0", p))
+        w = New Web("doc_inc_checkListOT_reporte&id=" & p)
+        w.s_enviar("ctl$gri_check$grd_datos", "Select$0")
+        w.s_clic("ctl$bti_eliminar")
+        Assert.Equal(0, f_int("select count(*) from equ_equipoatributo where active=1 and id_reportetecnico=@p0", p) + f_int("select count(*) from ""doc_documento.ot_pruebachecklist"" where active=1 and ""id_documento.ot""=@p0", p))
+    End Sub
+
+    <Fact>
+    Public Sub DocumentoCerradoNoSeEdita()
+        Const p = 730000
+        s_datos(p)
+        f_obj_sql("update doc_documento set id_estadotipodocumento=(select min(id) from doc_estadotipodocumento where estadotipodocumento_codigo='CER' and id_tipodocumento=2) where id=@p0;" &
+                  "insert into ""doc_documento.ot_pruebachecklist""(""id_documento.ot"",id_pruebachecklist) values (@p0,@p0)", p)
+        Dim w As New Web("doc_inc_checkListOT&id=" & p)
+        w.s_enviar("ctl$gri_check$grd_datos", "Select$0")
+        Assert.Matches("<input type=""image"" name=""ctl\$btiAceptar""[^>]*aspNetDisabled", w.a_str_html)
+        Assert.Matches("<input type=""image"" name=""ctl\$btiAceptar""[^>]*aspNetDisabled", New Web("doc_inc_checkListOT_reporte&id=" & p).a_str_html)
+    End Sub
+
+    ''' <summary>A browser on the example page: keeps the form's fields and posts them back.</summary>
+    Private Class Web
+        Public a_str_html As String
+        Private ReadOnly m_str_url As String
+        Private ReadOnly m_col As New Specialized.NameValueCollection
+
+        Public Sub New(ByVal p_str_control As String)
+            m_str_url = "http://127.0.0.1:" & Environment.GetEnvironmentVariable("SAMM_PORT") & "/ejemplo.aspx?control=" & p_str_control
+            s_leer(New Net.WebClient With {.Encoding = Text.Encoding.UTF8}.DownloadString(m_str_url))
+        End Sub
+
+        Public Sub s_clic(ByVal p_str_boton As String, ByVal ParamArray p_str_campos() As String)
+            s_enviar("", "", p_str_campos.Concat({p_str_boton & ".x=1", p_str_boton & ".y=1"}).ToArray())
+        End Sub
+
+        ''' <summary>Posts the form with the fields "name=value" changed ("name=" unticks).</summary>
+        Public Sub s_enviar(ByVal p_str_objetivo As String, ByVal p_str_argumento As String, ByVal ParamArray p_str_campos() As String)
+            m_col("__EVENTTARGET") = p_str_objetivo
+            m_col("__EVENTARGUMENT") = p_str_argumento
+            For Each t_str In p_str_campos
+                Dim t_int = t_str.IndexOf("="c)
+                If t_str.EndsWith("=") Then m_col.Remove(t_str.Remove(t_int)) Else m_col(t_str.Remove(t_int)) = t_str.Substring(t_int + 1)
+            Next
+            s_leer(Text.Encoding.UTF8.GetString(New Net.WebClient().UploadValues(m_str_url, m_col)))
+        End Sub
+
+        Private Sub s_leer(ByVal p_str_html As String)
+            a_str_html = p_str_html
+            Assert.DoesNotContain("exceptionMessage", a_str_html)
+            m_col.Clear()
+            Dim t_att = Function(a As String, n As String) System.Web.HttpUtility.HtmlDecode(Text.RegularExpressions.Regex.Match(a, "\b" & n & "=""([^""]*)""").Groups(1).Value)
+            For Each t_mat As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(a_str_html, "<input ([^>]*)>|<select ([^>]*)>(.*?)</select>|<textarea ([^>]*)>\r?\n?(.*?)</textarea>", Text.RegularExpressions.RegexOptions.Singleline)
+                Dim g = t_mat.Groups
+                Dim t_str_tipo = t_att(g(1).Value, "type")
+                If g(1).Success AndAlso t_str_tipo <> "image" AndAlso (t_str_tipo <> "checkbox" OrElse g(1).Value.Contains("checked=")) Then m_col(t_att(g(1).Value, "name")) = If(g(1).Value.Contains("value="), t_att(g(1).Value, "value"), "on")
+                If g(2).Success Then
+                    Dim t_opc = Text.RegularExpressions.Regex.Match(g(3).Value, "<option selected=""selected"" value=""([^""]*)""")
+                    If Not t_opc.Success Then t_opc = Text.RegularExpressions.Regex.Match(g(3).Value, "<option value=""([^""]*)""")
+                    m_col(t_att(g(2).Value, "name")) = System.Web.HttpUtility.HtmlDecode(t_opc.Groups(1).Value)
+                End If
+                If g(4).Success Then m_col(t_att(g(4).Value, "name")) = System.Web.HttpUtility.HtmlDecode(g(5).Value)
+            Next
+        End Sub
+    End Class
+
+End Class
