@@ -23,13 +23,13 @@ Public Class CheckListTests
     ' Fills every type, ticks both options, saves; then shows them again and unticks the second option.
     Private Shared Sub s_llenarYGuardar(ByVal w As Web, ByVal p As Integer, ByVal p_str_largo As String)
         Dim f = "ctl$dtlDatos$ctl0"
-        w.s_clic("ctl$btiAceptar", f & "2$txtValor=Hola", f & "3$txtValorNumerico=3,5", f & "4$drpValor=" & (p + 2), f & "4$txtDescList=ajustar",
+        s_clic(w, "btiAceptar", f & "2$txtValor=Hola", f & "3$txtValorNumerico=3,5", f & "4$drpValor=" & (p + 2), f & "4$txtDescList=ajustar",
                    f & "5$chbValores$0=" & (p + 3), f & "5$chbValores$1=" & (p + 4), f & "5$txtDescList=leve", f & "6$" & p_str_largo & "=larga", f & "2$fecTomaDato$txt_fecha=01/02/2024")
         Assert.Equal(6, f_int("select count(*) from equ_equipoatributo where active=1 and ""id_documento.ot""=@p0 and coalesce(equipoatributo,'') in ('Hola','3,5','ajustar','leve','larga')", p))
         For Each t_str In {"value=""Hola""", "value=""3,5""", "selected=""selected"" value=""" & (p + 2), "checked=""checked"" value=""" & (p + 4), "value=""leve""", ">" & vbCrLf & "larga</textarea>", "Motor"}
             Assert.Contains(t_str, w.a_str_html)
         Next
-        w.s_clic("ctl$btiAceptar", f & "5$chbValores$1=")
+        s_clic(w, "btiAceptar", f & "5$chbValores$1=")
         Assert.Equal(0, f_int("select active from equ_equipoatributo where id_opcionatributo=@p0 and id_atributo=@p1", p + 4, p + 5))
     End Sub
 
@@ -38,15 +38,16 @@ Public Class CheckListTests
         Const p = 710000
         s_datos(p)
         f_obj_sql("insert into equ_equipoatributo(eid,id_atributo,id_equipo,""id_documento.ot"",id_pruebachecklist,id_reportetecnico) values (1,@p0+1,@p0,@p0,@p0,@p0)", p)
-        Dim w As New Web("doc_inc_checkListOT&id=" & p)
+        Dim w = f_web("doc_inc_checkListOT&id=" & p)
         Assert.Contains("Lista" & p & "</option>", w.a_str_html)
-        w.s_enviar("ctl$drp_check", "", "ctl$drp_check=" & p)
+        w.s_poner("drp_check", p)
+        w.f_str_evento("drp_check")
         Dim t_int_enlace = f_int("select id from ""doc_documento.ot_pruebachecklist"" where active=1 and ""id_documento.ot""=@p0", p)
-        w.s_enviar("ctl$gri_check$grd_datos", "Select$0")
+        w.f_str_evento("ctl$gri_check$grd_datos", "Select$0")
         Assert.Contains("popup_ventanaNuevo(&#39;doc_documento_ot&#39;,&#39;imp&#39;,null,null,&#39;&amp;id=" & p, w.a_str_html)
         Assert.Contains("ort_reporteTecnico.aspx?n=8&id=" & p & "'", w.a_str_html)
         s_llenarYGuardar(w, p, "txtValor")
-        w.s_clic("ctl$bti_eliminar")
+        s_clic(w, "bti_eliminar")
         Assert.Equal(0, f_int("select active from ""doc_documento.ot_pruebachecklist"" where id=@p0", t_int_enlace))
         Assert.Equal(0, f_int("select count(*) from equ_equipoatributo where active=1 and ""id_documento.ot""=@p0 and id_reportetecnico=0", p))
     End Sub
@@ -55,14 +56,15 @@ Public Class CheckListTests
     Public Sub ReporteTecnico()
         Const p = 720000
         s_datos(p)
-        Dim w As New Web("doc_inc_checkListOT_reporte&id=" & p)
-        w.s_enviar("ctl$drp_check", "", "ctl$drp_check=" & p)
+        Dim w = f_web("doc_inc_checkListOT_reporte&id=" & p)
+        w.s_poner("drp_check", p)
+        w.f_str_evento("drp_check")
         Assert.Equal(1, f_int("select count(*) from ""doc_documento.ot_pruebachecklist"" where active=1 and ""id_documento.ot""=@p0 and id_pruebachecklist=@p0", p))
         s_llenarYGuardar(w, p, "txt_largo$txt_texto")
         Assert.Equal(6, f_int("select count(*) from equ_equipoatributo where id_reportetecnico=@p0", p))
-        w = New Web("doc_inc_checkListOT_reporte&id=" & p)
-        w.s_enviar("ctl$gri_check$grd_datos", "Select$0")
-        w.s_clic("ctl$bti_eliminar")
+        w = f_web("doc_inc_checkListOT_reporte&id=" & p)
+        w.f_str_evento("ctl$gri_check$grd_datos", "Select$0")
+        s_clic(w, "bti_eliminar")
         Assert.Equal(0, f_int("select count(*) from equ_equipoatributo where active=1 and id_reportetecnico=@p0", p) + f_int("select count(*) from ""doc_documento.ot_pruebachecklist"" where active=1 and ""id_documento.ot""=@p0", p))
     End Sub
 
@@ -72,55 +74,25 @@ Public Class CheckListTests
         s_datos(p)
         f_obj_sql("update doc_documento set id_estadotipodocumento=(select min(id) from doc_estadotipodocumento where estadotipodocumento_codigo='CER' and id_tipodocumento=2) where id=@p0;" &
                   "insert into ""doc_documento.ot_pruebachecklist""(""id_documento.ot"",id_pruebachecklist) values (@p0,@p0)", p)
-        Dim w As New Web("doc_inc_checkListOT&id=" & p)
-        w.s_enviar("ctl$gri_check$grd_datos", "Select$0")
+        Dim w = f_web("doc_inc_checkListOT&id=" & p)
+        w.f_str_evento("ctl$gri_check$grd_datos", "Select$0")
         Assert.Matches("<input type=""image"" name=""ctl\$btiAceptar""[^>]*aspNetDisabled", w.a_str_html)
-        Assert.Matches("<input type=""image"" name=""ctl\$btiAceptar""[^>]*aspNetDisabled", New Web("doc_inc_checkListOT_reporte&id=" & p).a_str_html)
+        Assert.Matches("<input type=""image"" name=""ctl\$btiAceptar""[^>]*aspNetDisabled", f_web("doc_inc_checkListOT_reporte&id=" & p).a_str_html)
     End Sub
 
-    ''' <summary>A browser on the example page: keeps the form's fields and posts them back.</summary>
-    Private Class Web
-        Public a_str_html As String
-        Private ReadOnly m_str_url As String
-        Private ReadOnly m_col As New Specialized.NameValueCollection
+    ''' <summary>Opens the control on the example page.</summary>
+    Private Shared Function f_web(ByVal p_str_control As String) As Web
+        f_web = New Web()
+        f_web.f_str_abrir("ejemplo.aspx?control=" & p_str_control)
+    End Function
 
-        Public Sub New(ByVal p_str_control As String)
-            m_str_url = "http://127.0.0.1:" & Environment.GetEnvironmentVariable("SAMM_PORT") & "/ejemplo.aspx?control=" & p_str_control
-            s_leer(New Net.WebClient With {.Encoding = Text.Encoding.UTF8}.DownloadString(m_str_url))
-        End Sub
-
-        Public Sub s_clic(ByVal p_str_boton As String, ByVal ParamArray p_str_campos() As String)
-            s_enviar("", "", p_str_campos.Concat({p_str_boton & ".x=1", p_str_boton & ".y=1"}).ToArray())
-        End Sub
-
-        ''' <summary>Posts the form with the fields "name=value" changed ("name=" unticks).</summary>
-        Public Sub s_enviar(ByVal p_str_objetivo As String, ByVal p_str_argumento As String, ByVal ParamArray p_str_campos() As String)
-            m_col("__EVENTTARGET") = p_str_objetivo
-            m_col("__EVENTARGUMENT") = p_str_argumento
-            For Each t_str In p_str_campos
-                Dim t_int = t_str.IndexOf("="c)
-                If t_str.EndsWith("=") Then m_col.Remove(t_str.Remove(t_int)) Else m_col(t_str.Remove(t_int)) = t_str.Substring(t_int + 1)
-            Next
-            s_leer(Text.Encoding.UTF8.GetString(New Net.WebClient().UploadValues(m_str_url, m_col)))
-        End Sub
-
-        Private Sub s_leer(ByVal p_str_html As String)
-            a_str_html = p_str_html
-            Assert.DoesNotContain("exceptionMessage", a_str_html)
-            m_col.Clear()
-            Dim t_att = Function(a As String, n As String) System.Web.HttpUtility.HtmlDecode(Text.RegularExpressions.Regex.Match(a, "\b" & n & "=""([^""]*)""").Groups(1).Value)
-            For Each t_mat As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(a_str_html, "<input ([^>]*)>|<select ([^>]*)>(.*?)</select>|<textarea ([^>]*)>\r?\n?(.*?)</textarea>", Text.RegularExpressions.RegexOptions.Singleline)
-                Dim g = t_mat.Groups
-                Dim t_str_tipo = t_att(g(1).Value, "type")
-                If g(1).Success AndAlso t_str_tipo <> "image" AndAlso (t_str_tipo <> "checkbox" OrElse g(1).Value.Contains("checked=")) Then m_col(t_att(g(1).Value, "name")) = If(g(1).Value.Contains("value="), t_att(g(1).Value, "value"), "on")
-                If g(2).Success Then
-                    Dim t_opc = Text.RegularExpressions.Regex.Match(g(3).Value, "<option selected=""selected"" value=""([^""]*)""")
-                    If Not t_opc.Success Then t_opc = Text.RegularExpressions.Regex.Match(g(3).Value, "<option value=""([^""]*)""")
-                    m_col(t_att(g(2).Value, "name")) = System.Web.HttpUtility.HtmlDecode(t_opc.Groups(1).Value)
-                End If
-                If g(4).Success Then m_col(t_att(g(4).Value, "name")) = System.Web.HttpUtility.HtmlDecode(g(5).Value)
-            Next
-        End Sub
-    End Class
+    ''' <summary>Sets the fields "name=value" ("name=" unticks) and clicks the button.</summary>
+    Private Shared Sub s_clic(ByVal w As Web, ByVal p_str_boton As String, ByVal ParamArray p_str_campos() As String)
+        For Each t_str In p_str_campos
+            Dim t_int = t_str.IndexOf("="c)
+            If t_str.EndsWith("=") Then w.s_quitar(t_str.Remove(t_int)) Else w.s_poner(t_str.Remove(t_int), t_str.Substring(t_int + 1))
+        Next
+        w.f_str_clic(p_str_boton)
+    End Sub
 
 End Class
