@@ -43,6 +43,7 @@
 <head runat="server"><title>Ejemplo</title></head>
 <body>
     <form id="form1" runat="server">
+        <asp:ScriptManager ID="scm" runat="server" />
         <asp:PlaceHolder ID="plh_control" runat="server" />
         <p>Eventos: <asp:Label ID="lbl_eventos" runat="server" EnableViewState="false" /></p>
     </form>
