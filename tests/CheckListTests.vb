@@ -20,7 +20,7 @@ Public Class CheckListTests
         Return CInt(f_obj_sql(p_str_sql, p_obj))
     End Function
 
-    ' Fills every type, ticks both options, saves; then shows them again and unticks the second option.
+    ' Fills every type, ticks both options, saves; then shows them again unticks the second option and ticks it again.
     Private Shared Sub s_llenarYGuardar(ByVal w As Web, ByVal p As Integer, ByVal p_str_largo As String)
         Dim f = "ctl$dtlDatos$ctl0"
         s_clic(w, "btiAceptar", f & "2$txtValor=Hola", f & "3$txtValorNumerico=3,5", f & "4$drpValor=" & (p + 2), f & "4$txtDescList=ajustar",
@@ -31,6 +31,8 @@ Public Class CheckListTests
         Next
         s_clic(w, "btiAceptar", f & "5$chbValores$1=")
         Assert.Equal(0, f_int("select active from equ_equipoatributo where id_opcionatributo=@p0 and id_atributo=@p1", p + 4, p + 5))
+        s_clic(w, "btiAceptar", f & "5$chbValores$1=" & (p + 4))
+        Assert.Equal(1, f_int("select active from equ_equipoatributo where id_opcionatributo=@p0 and id_atributo=@p1", p + 4, p + 5))
     End Sub
 
     <Fact>

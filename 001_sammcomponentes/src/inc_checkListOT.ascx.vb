@@ -246,6 +246,7 @@ Partial Class controles_doc_inc_checkListOT
                     Dim oEquipoAtributo As New capadatos.samm_datos.equ_equipoAtributo(CInt(dtv_conEliminados(0)("id")), web.f_int_usuarioActual)
                     oEquipoAtributo.a_dat_fecha_ff = p_dat_fechaTomaDato
                     oEquipoAtributo.a_str_equipoAtributo = p_str_text
+                    oEquipoAtributo.a_bol_active = True
                     lbl_mensaje.Text &= oEquipoAtributo.f_strActualizar(Nothing)
                 End If
             Else

@@ -250,7 +250,7 @@ Partial Class controles_doc_inc_checkListOT_reporte
             _dtv.RowFilter = "id_opcionatributo=" & fila.Value
 
             ' Checked with no stored row inserts a new row. Checked with a stored row updates its
-            ' date and text. Unchecked with a stored row deactivates it after the loop. Unchecked
+            ' date and text and makes it active again. Unchecked with a stored row deactivates it after the loop. Unchecked
             ' with none does nothing.
             If fila.Selected Then
                 If _dtv.Count = 0 Then
@@ -269,6 +269,7 @@ Partial Class controles_doc_inc_checkListOT_reporte
                     _objeto = New capadatos.samm_datos.equ_equipoAtributo(_dtv.Item(0).Item("id"), web.f_int_usuarioActual())
                     _objeto.a_dat_fecha_ff = p_dat_fechaTomaDato
                     _objeto.a_str_equipoAtributo = p_str_text
+                    _objeto.a_bol_active = True
                     lbl_mensaje.Text += _objeto.f_strActualizar(Nothing)
                 End If
             Else
