@@ -14,9 +14,8 @@ Namespace samcore
     End Class
 
     ''' <summary>
-    ''' Writes the signature's bytes to archivos/&lt;table&gt;/&lt;id&gt;/ under the web application's root
-    ''' (the current directory outside it): to p_str_archivo, or to firma_&lt;time&gt;.&lt;extension&gt;
-    ''' (png when none is given); an existing file is only overwritten when p_bol_reemplazar.
+    ''' Writes the signature's bytes to archivos/&lt;table&gt;/&lt;id&gt;/firma_&lt;time&gt;.png under the web
+    ''' application's root (the current directory outside it).
     ''' </summary>
     Public Class FirmaArchivo
         Implements interfaces.IFirmas
@@ -24,10 +23,8 @@ Namespace samcore
         Public Function f_str_firmarObjeto(ByVal p_int_id As Integer, ByVal p_str_tabla As String, ByVal p_str_archivo As String, ByVal p_byV_firma As Byte(), ByVal p_bol_reemplazar As Boolean, ByVal p_str_descripcion As String, ByVal p_str_extension As String) As String Implements interfaces.IFirmas.f_str_firmarObjeto
             Try
                 Dim t_str_carpeta As String = Path.Combine(If(HttpRuntime.AppDomainAppId Is Nothing, Environment.CurrentDirectory, HttpRuntime.AppDomainAppPath), "archivos", Path.GetFileName(p_str_tabla), p_int_id.ToString())
-                Dim t_str_archivo As String = If(p_str_archivo = "", "firma_" & Now.ToString("yyyyMMddHHmmssfff") & "." & If(p_str_extension = "", "png", p_str_extension.TrimStart("."c)), Path.GetFileName(p_str_archivo))
                 Directory.CreateDirectory(t_str_carpeta)
-                t_str_archivo = Path.Combine(t_str_carpeta, t_str_archivo)
-                If File.Exists(t_str_archivo) AndAlso Not p_bol_reemplazar Then Return "El archivo ya existe: " & Path.GetFileName(t_str_archivo)
+                Dim t_str_archivo As String = Path.Combine(t_str_carpeta, "firma_" & Now.ToString("yyyyMMddHHmmssfff") & ".png")
                 File.WriteAllBytes(t_str_archivo, p_byV_firma)
                 Return ""
             Catch ex As Exception
