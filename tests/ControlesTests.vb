@@ -5,7 +5,6 @@ Public Class ControlesTests
 
     <Fact>
     Public Sub PendientesCampana()
-        f_obj_sql("insert into gen_tabla (tabla, multiempresa) values ('equ_campana', 1)")
         Dim t_int_campana As Integer = f_obj_sql("insert into equ_campana (campana, eid) values ('Campaña', 1) returning id")
         For Each t_obj As Object() In {New Object() {"Motor M", 1}, New Object() {"Bomba B", 1}, New Object() {"Grúa de otra empresa", 2}}
             f_obj_sql("with e as (insert into equ_equipo (equipo, eid) values (@p1, @p2) returning id) insert into equ_campana_equipo (id_campana, id_equipo, eid) select @p0, id, @p2 from e", t_int_campana, t_obj(0), t_obj(1))

@@ -26,6 +26,7 @@ INSERT INTO doc_estadotipodocumento_subtipodocumento (eid, id_estadotipodocument
 -- Tables whose rows are kept per company (multiempresa 1).
 CREATE TABLE IF NOT EXISTS gen_tabla (id serial PRIMARY KEY, active integer DEFAULT 1, eid integer, licencia text, id_usuario integer,
   tabla text, multiempresa integer DEFAULT 0);
+INSERT INTO gen_tabla (tabla, multiempresa) VALUES ('equ_campana', 1);
 
 -- Campaigns: the equipment each one covers, pending until attended.
 CREATE TABLE IF NOT EXISTS equ_campana (id serial PRIMARY KEY, active integer DEFAULT 1, eid integer, licencia text, id_usuario integer,
