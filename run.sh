@@ -94,6 +94,9 @@ case "${1:-}" in
   test)
     build; db; host
     trap stop EXIT
-    dotnet test tests/tests.vbproj -nologo -v q --logger "console;verbosity=normal" ;;
+    rc=0
+    dotnet test tests/tests.vbproj -nologo -v q --logger "console;verbosity=normal" | tee "$data/test.log" || rc=$?
+    echo "$(awk '/^ +Passed: /{p=$2} /^ +Failed: /{f=$2} END{print p+0}' "$data/test.log") passed, $(awk '/^ +Failed: /{f=$2} END{print f+0}' "$data/test.log") failed"
+    exit $rc ;;
   *) sed -n 2,7p "$0"; exit 2 ;;
 esac
