@@ -31,7 +31,7 @@ function s_checkTodo(c, n) { var t = c; while (t.tagName != 'TABLE') t = t.paren
 <tr><td><asp:Label ID="lbl_fechaSugerida_fh" runat="server" /></td>
  <td><asp:Label ID="lbl_fechaSugerida_fh_busDesde" runat="server" /> <uc:fechaAvanzada ID="fec_fechaSugerida_fh" runat="server" />
   <asp:Label ID="lbl_fechaSugerida_fh_busA" runat="server" /> <uc:fechaAvanzada ID="fec_fechaSugerida_fh_bus" runat="server" /></td></tr>
-<tr><td><samm:BotonImagen ID="bti_aceptar" runat="server" ImageUrl="~/imagenes/aceptar.png" AlternateText="Aceptar" /></td>
+<tr><td><samm:BotonImagen ID="bti_aceptar" runat="server" AlternateText="Aceptar" /></td>
  <td><asp:CheckBox ID="chb_seleccionarTODO" runat="server" /> <asp:DropDownList ID="drpnum" runat="server" AutoPostBack="true" />
   <asp:Label ID="lbl_numeroREG" runat="server" /></td></tr>
 </table>
@@ -48,4 +48,4 @@ function s_checkTodo(c, n) { var t = c; while (t.tagName != 'TABLE') t = t.paren
   <asp:BoundField DataField="documento" HeaderText="Documento" />
  </Columns>
 </asp:GridView>
-<samm:BotonImagen ID="bti_siguiente" runat="server" ImageUrl="~/imagenes/siguiente.png" AlternateText="Siguiente" />
+<samm:BotonImagen ID="bti_siguiente" runat="server" AlternateText="Siguiente" />

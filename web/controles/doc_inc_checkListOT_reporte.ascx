@@ -15,8 +15,8 @@
       <asp:CheckBox ID="chb_mostrarSugeridos" runat="server" AutoPostBack="true" CssClass="lbl" /></td></tr>
   <tr><td colspan="2"><uc:grilla ID="gri_check" runat="server" /></td></tr>
   <tr><td colspan="2">
-    <cc:BotonImagen ID="bti_eliminar" runat="server" ImageUrl="~/imagenes/eliminar.png" CausesValidation="false" />
-    <cc:BotonImagen ID="btiImprimir" runat="server" ImageUrl="~/imagenes/imprimir.png" CausesValidation="false" />
+    <cc:BotonImagen ID="bti_eliminar" runat="server" AlternateText="Eliminar" CausesValidation="false" />
+    <cc:BotonImagen ID="btiImprimir" runat="server" AlternateText="Imprimir" CausesValidation="false" />
     <asp:CheckBox ID="chb_fechas" runat="server" /> <uc:fecha ID="FechaCopia" runat="server" /></td></tr>
 </table>
 <asp:GridView ID="dtlDatos" runat="server" ClientIDMode="AutoID" AutoGenerateColumns="false" ShowHeader="false" GridLines="None">
@@ -43,5 +43,5 @@
     </table>
   </ItemTemplate></asp:TemplateField></Columns>
 </asp:GridView>
-<cc:BotonImagen ID="btiAceptar" runat="server" ImageUrl="~/imagenes/aceptar.png" />
+<cc:BotonImagen ID="btiAceptar" runat="server" AlternateText="Aceptar" />
 <asp:Label ID="lbl_mensaje" runat="server" />

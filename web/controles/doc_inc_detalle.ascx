@@ -6,7 +6,7 @@ function ocultar_bocadillo() { document.getElementById('bocadillo').style.displa
 </script>
 <div id="bocadillo" style="display:none;position:absolute;background:#ffffe0;border:1px solid #999;padding:4px"></div>
 <asp:CheckBoxList ID="chbValores" runat="server" RepeatDirection="Horizontal" RepeatColumns="7" />
-<samm:BotonImagen ID="bti_aceptar" runat="server" ImageUrl="~/imagenes/aceptar.png" AlternateText="Aceptar" />
+<samm:BotonImagen ID="bti_aceptar" runat="server" AlternateText="Aceptar" />
 <asp:GridView ID="grd_items" runat="server" AutoGenerateColumns="false" ShowFooter="true">
   <Columns>
     <asp:BoundField DataField="cat_catalogo_codigoInventario" HeaderText="<%$ Resources:res_campoGrilla, cat_reemplazo_cat_catalogo_repuesto_1_codigoInventario %>" />
