@@ -60,7 +60,7 @@ http {
   }
 }
 NGX
-  (cd "$top/site" && setsid sh -c "echo \$\$ > '$data/fastcgi.pid'; exec fastcgi-mono-server4 /applications=/:'$top/site'/ /socket=tcp:127.0.0.1:$SAMM_FCGIPORT") < /dev/null > "$data/fastcgi.log" 2>&1 &
+  (mkdir -p "$data/tmp" && cd "$top/site" && TMPDIR="$data/tmp" setsid sh -c "echo \$\$ > '$data/fastcgi.pid'; exec fastcgi-mono-server4 /applications=/:'$top/site'/ /socket=tcp:127.0.0.1:$SAMM_FCGIPORT") < /dev/null > "$data/fastcgi.log" 2>&1 &
   (setsid nginx -c "$data/nginx.conf" > "$data/nginx.log" 2>&1 &)
   for i in $(seq 1 120); do
     code=$(curl -s -o /dev/null -w '%{http_code}' "http://127.0.0.1:$SAMM_PORT/ejemplo.aspx" || true)
