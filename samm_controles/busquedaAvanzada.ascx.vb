@@ -51,6 +51,11 @@ Namespace samm_controles
             drp_lista.Items.Insert(0, New ListItem(Resources.res_controles.seleccione, "0"))
         End Sub
 
+        ''' <summary>Lists its rows when first shown, unless its page has already bound it.</summary>
+        Protected Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+            If Not IsPostBack AndAlso drp_lista.Items.Count = 0 Then s_enlazar()
+        End Sub
+
         Protected Sub txt_busqueda_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txt_busqueda.TextChanged
             s_enlazar()
         End Sub

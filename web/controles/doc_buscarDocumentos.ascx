@@ -2,11 +2,6 @@
 <%@ Register Src="~/controles/busquedaAvanzada.ascx" TagName="busquedaAvanzada" TagPrefix="uc" %>
 <%@ Register Src="~/controles/general_fechaAvanzada.ascx" TagName="fechaAvanzada" TagPrefix="uc" %>
 <script runat="server">
-    // The subtype and client searches are never bound by the code, and the subtype box posts no change: they list their rows on first load.
-    protected override void OnLoad(EventArgs e) {
-        base.OnLoad(e);
-        if (!IsPostBack) { bus_subtipo_documento.s_enlazar(); bus_tercero_cliente.s_enlazar(); }
-    }
     // Relative links (hyp_OT's "../../forms/doc/...") are written from the control's own folder, controles/doc/.
     public override string TemplateSourceDirectory { get { return VirtualPathUtility.ToAbsolute("~/controles/doc"); } }
 </script>
