@@ -71,6 +71,13 @@ Namespace samm_datos
             End Using
         End Function
 
+        ''' <summary>" and [alias.]eid=@pN" with the company added to the values; "" for no company.</summary>
+        Public Shared Function f_str_filtroEmpresa(ByVal p_str_alias As String, ByVal p_str_empresa As String, ByVal p_lst_valores As List(Of Object)) As String
+            If String.IsNullOrEmpty(p_str_empresa) Then Return ""
+            p_lst_valores.Add(CInt(p_str_empresa))
+            Return " and " & If(p_str_alias = "", "", p_str_alias & ".") & "eid=@p" & (p_lst_valores.Count - 1)
+        End Function
+
         Private Shared Sub s_agregarParametros(ByVal p_cmd As NpgsqlCommand, ByVal p_obj_valores() As Object)
             For t_int_i As Integer = 0 To p_obj_valores.Length - 1
                 p_cmd.Parameters.AddWithValue("p" & t_int_i, If(p_obj_valores(t_int_i), DBNull.Value))

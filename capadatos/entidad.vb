@@ -159,15 +159,9 @@ Namespace samm_datos
         ''' the company filter when p_str_empresa is not empty, and the order.
         ''' </summary>
         Protected Shared Function f_dtt_consultar(ByVal p_str_origen As String, ByVal p_str_where As String, ByVal p_str_orden As String, ByVal p_str_campos As String, ByVal p_str_empresa As String) As DataTable
-            Dim t_str_sql As String = "select " & If(String.IsNullOrWhiteSpace(p_str_campos), "*", p_str_campos) & " from """ & p_str_origen & """"
-            Dim t_lst_filtros As New List(Of String)
-            If Not String.IsNullOrWhiteSpace(p_str_where) Then t_lst_filtros.Add("(" & p_str_where & ")")
             Dim t_lst_valores As New List(Of Object)
-            If Not String.IsNullOrEmpty(p_str_empresa) Then
-                t_lst_filtros.Add("eid=@p0")
-                t_lst_valores.Add(CInt(p_str_empresa))
-            End If
-            If t_lst_filtros.Count > 0 Then t_str_sql &= " where " & String.Join(" and ", t_lst_filtros)
+            Dim t_str_sql As String = "select " & If(String.IsNullOrWhiteSpace(p_str_campos), "*", p_str_campos) & " from """ & p_str_origen & """ where " &
+                If(String.IsNullOrWhiteSpace(p_str_where), "true", "(" & p_str_where & ")") & conexion.f_str_filtroEmpresa("", p_str_empresa, t_lst_valores)
             If Not String.IsNullOrWhiteSpace(p_str_orden) Then t_str_sql &= " order by " & p_str_orden
             Return conexion.f_dtt_consultar(t_str_sql, p_str_campos, t_lst_valores.ToArray())
         End Function

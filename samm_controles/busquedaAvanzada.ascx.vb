@@ -42,11 +42,11 @@ Namespace samm_controles
         End Property
 
         Public Sub s_enlazar()
+            Dim t_lst_valores As New List(Of Object) From {"%" & txt_busqueda.Text & "%"}
             Dim t_str_sql As String = "select id, " & a_str_campo & " as texto from " & a_str_tabla & " where active=1 and cast(" & a_str_campo & " as text) ilike @p0"
-            Dim t_str_empresa As String = f_str_empresaActual(a_str_tabla)
             If a_str_filtros <> "" Then t_str_sql &= " and (" & a_str_filtros & ")"
-            If t_str_empresa <> "" Then t_str_sql &= " and eid=@p1"
-            drp_lista.DataSource = conexion.f_dtt_consultar(t_str_sql & " order by 2", "", "%" & txt_busqueda.Text & "%", CInt(Val(t_str_empresa)))
+            t_str_sql &= conexion.f_str_filtroEmpresa("", f_str_empresaActual(a_str_tabla), t_lst_valores)
+            drp_lista.DataSource = conexion.f_dtt_consultar(t_str_sql & " order by 2", "", t_lst_valores.ToArray())
             drp_lista.DataBind()
             drp_lista.Items.Insert(0, New ListItem(Resources.res_controles.seleccione, "0"))
         End Sub

@@ -4,7 +4,7 @@ Public Class Equipo
     Public Shared Function f_dtt_equiposCampana(ByVal p_int_idCampana As Integer, ByVal p_bol_pendientes As Boolean, ByVal p_str_empresa As String, ByVal p_str_filtro As String) As DataTable
         Dim t_lst_valores As New List(Of Object) From {p_int_idCampana, If(p_bol_pendientes, 0, 1)}
         Return conexion.f_dtt_consultar("select e.id, e.equipo from equ_campana_equipo c join equ_equipo e on e.id=c.id_equipo where c.active=1 and e.active=1 and c.id_campana=@p0 and c.atendido<=@p1" &
-            Miscelanea.f_str_filtroEmpresa("c", p_str_empresa, t_lst_valores) & If(String.IsNullOrEmpty(p_str_filtro), "", " and (" & p_str_filtro & ")") & " order by e.equipo", "", t_lst_valores.ToArray())
+            conexion.f_str_filtroEmpresa("c", p_str_empresa, t_lst_valores) & If(String.IsNullOrEmpty(p_str_filtro), "", " and (" & p_str_filtro & ")") & " order by e.equipo", "", t_lst_valores.ToArray())
     End Function
 
     ''' <summary>
@@ -20,7 +20,7 @@ Public Class Equipo
         Return conexion.f_dtt_consultar("with a as (select l.orden, t.id as id_atributo, t.atributo, t.id_tipoatributo, t.id_seccionatributo," &
             " min(l.orden) over (partition by coalesce(t.id_seccionatributo,-t.id)) as orden_seccion" &
             " from cat_pruebachecklist_atributo l join cat_atributo t on t.id=l.id_atributo where l.active=1 and t.active=1 and l.id_pruebachecklist=@p0" &
-            Miscelanea.f_str_filtroEmpresa("t", p_str_empresa, t_lst_valores) & ")" &
+            conexion.f_str_filtroEmpresa("t", p_str_empresa, t_lst_valores) & ")" &
             " select id, id_atributo, atributo, ""cat_atributo_id_seccionAtributo"", ""cat_atributo_id_tipoAtributo"", valor, ""fechaToma"", id_opcionatributo, id_reporte from (" &
             "select min(e.id) as id, a.id_atributo, a.atributo, coalesce(a.id_seccionatributo,0) as ""cat_atributo_id_seccionAtributo"", a.id_tipoatributo as ""cat_atributo_id_tipoAtributo""," &
             " case when count(e.id)=0 then '' when a.id_tipoatributo=5 then string_agg(e.id_opcionatributo::text,'||' order by e.id)||'&&'||coalesce(max(e.equipoatributo),'') else coalesce(max(e.equipoatributo),'') end as valor," &

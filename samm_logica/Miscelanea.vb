@@ -10,11 +10,4 @@ Public Class Miscelanea
         Return String.Join(p_str_separador, p_dtt_datos.Rows.Cast(Of DataRow).Select(Function(r) r(p_str_columna).ToString()))
     End Function
 
-    ''' <summary>" and alias.eid=@pN" with the company added to the values; "" for no company.</summary>
-    Friend Shared Function f_str_filtroEmpresa(ByVal p_str_alias As String, ByVal p_str_empresa As String, ByVal p_lst_valores As List(Of Object)) As String
-        If String.IsNullOrEmpty(p_str_empresa) Then Return ""
-        p_lst_valores.Add(CInt(p_str_empresa))
-        Return " and " & p_str_alias & ".eid=@p" & (p_lst_valores.Count - 1)
-    End Function
-
 End Class
