@@ -2,20 +2,20 @@ Imports System.Web.UI
 
 Namespace samm_controles
 
-    ''' <summary>A date typed in txt_fecha; an empty or unreadable text reads as Nothing.</summary>
+    ''' <summary>A date typed in txt_fecha; an empty or unreadable text reads as Nothing, and Nothing or Date.MinValue shows empty.</summary>
     Partial Public Class controles_general_fechaAvanzada
         Inherits UserControl
 
         Protected WithEvents txt_fecha As TextBox
 
-        Public Property FechaSeleccionada() As Date
+        Public Property FechaSeleccionada() As Object
             Get
                 Dim t_dat_fecha As Date
-                Date.TryParse(txt_fecha.Text, t_dat_fecha)
-                Return t_dat_fecha
+                If Date.TryParse(txt_fecha.Text, t_dat_fecha) Then Return t_dat_fecha
+                Return Nothing
             End Get
-            Set(ByVal value As Date)
-                txt_fecha.Text = If(value = Nothing, "", value.ToShortDateString())
+            Set(ByVal value As Object)
+                txt_fecha.Text = If(value = Nothing, "", CDate(value).ToShortDateString())
             End Set
         End Property
 

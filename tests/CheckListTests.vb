@@ -4,14 +4,14 @@ Imports Xunit
 Public Class CheckListTests
 
     ' A work order, equipment, report and suggested list, all with id p: section "Motor" holding text (p+1),
-    ' number (p+2), option (p+4; options p+1, p+2) and multiple options (p+5; options p+3, p+4); long text (p+6).
+    ' number (p+2), option (p+4; options p+1, p+2) and multiple options (p+5; options p+3, p+4); long text (p+6); date (p+7).
     Private Shared Sub s_datos(ByVal p As Integer)
         f_obj_sql("insert into ""cat_catalogo.equipo""(id,eid) values (@p0,1); insert into equ_equipo(id,eid,""id_catalogo.equipo"") values (@p0,1,@p0);" &
             "insert into doc_documento(id,eid,id_tipodocumento) values (@p0,1,2); insert into ""doc_documento.ot""(id,eid,id_equipo) values (@p0,1,@p0);" &
             "insert into cat_pruebachecklist(id,eid,pruebachecklist) values (@p0,1,'Lista'||@p0); insert into ""cat_catalogo.equipo_pruebachecklist""(eid,""id_catalogo.equipo"",id_pruebachecklist) values (1,@p0,@p0);" &
             "insert into cat_seccionatributo(id,eid,seccionatributo) values (@p0,1,'Motor'); insert into cat_atributo(id,eid,atributo,id_tipoatributo,id_seccionatributo) values" &
-            " (@p0+1,1,'Texto',1,@p0),(@p0+2,1,'Numero',2,@p0),(@p0+4,1,'Estado',4,@p0),(@p0+5,1,'Fallas',5,@p0),(@p0+6,1,'Notas',6,null);" &
-            "insert into cat_pruebachecklist_atributo(eid,id_pruebachecklist,id_atributo,orden) select 1,@p0,id,id from cat_atributo where id between @p0+1 and @p0+6;" &
+            " (@p0+1,1,'Texto',1,@p0),(@p0+2,1,'Numero',2,@p0),(@p0+4,1,'Estado',4,@p0),(@p0+5,1,'Fallas',5,@p0),(@p0+6,1,'Notas',6,null),(@p0+7,1,'Revisado',3,null);" &
+            "insert into cat_pruebachecklist_atributo(eid,id_pruebachecklist,id_atributo,orden) select 1,@p0,id,id from cat_atributo where id between @p0+1 and @p0+7;" &
             "insert into equ_opcionatributo(id,eid,opcionatributo,id_atributo,orden) values (@p0+1,1,'Bueno',@p0+4,1),(@p0+2,1,'Malo',@p0+4,2),(@p0+3,1,'Ruido',@p0+5,1),(@p0+4,1,'Fuga',@p0+5,2);" &
             "insert into ort_reportetecnico(id,eid) values (@p0,1); insert into ort_programacion(eid,id_reportetecnico,id_tipoprogramacion,""id_documento.ot"") values (1,@p0,6,@p0)", p)
     End Sub
@@ -20,19 +20,22 @@ Public Class CheckListTests
         Return CInt(f_obj_sql(p_str_sql, p_obj))
     End Function
 
-    ' Fills every type, ticks both options, saves; then shows them again unticks the second option and ticks it again.
+    ' Fills every type but the date, ticks both options, saves; then shows them again unticks the second option and ticks it again.
     Private Shared Sub s_llenarYGuardar(ByVal w As Web, ByVal p As Integer, ByVal p_str_largo As String)
         Dim f = "ctl$dtlDatos$ctl0"
         s_clic(w, "btiAceptar", f & "2$txtValor=Hola", f & "3$txtValorNumerico=3,5", f & "4$drpValor=" & (p + 2), f & "4$txtDescList=ajustar",
-                   f & "5$chbValores$0=" & (p + 3), f & "5$chbValores$1=" & (p + 4), f & "5$txtDescList=leve", f & "6$" & p_str_largo & "=larga", f & "2$fecTomaDato$txt_fecha=01/02/2024")
+                   f & "5$chbValores$0=on", f & "5$chbValores$1=on", f & "5$txtDescList=leve", f & "6$" & p_str_largo & "=larga", f & "2$fecTomaDato$txt_fecha=01/02/2024")
         Assert.Equal(6, f_int("select count(*) from equ_equipoatributo where active=1 and ""id_documento.ot""=@p0 and coalesce(equipoatributo,'') in ('Hola','3,5','ajustar','leve','larga')", p))
-        For Each t_str In {"value=""Hola""", "value=""3,5""", "selected=""selected"" value=""" & (p + 2), "checked=""checked"" value=""" & (p + 4), "value=""leve""", ">" & vbCrLf & "larga</textarea>", "Motor"}
+        For Each t_str In {"value=""Hola""", "value=""3,5""", "selected=""selected"" value=""" & (p + 2), "value=""leve""", ">" & vbCrLf & "larga</textarea>", "Motor"}
             Assert.Contains(t_str, w.a_str_html)
         Next
+        Assert.Matches("name=""ctl\$dtlDatos\$ctl05\$chbValores\$1"" checked=""checked""", w.a_str_html)
         s_clic(w, "btiAceptar", f & "5$chbValores$1=")
         Assert.Equal(0, f_int("select active from equ_equipoatributo where id_opcionatributo=@p0 and id_atributo=@p1", p + 4, p + 5))
-        s_clic(w, "btiAceptar", f & "5$chbValores$1=" & (p + 4))
+        s_clic(w, "btiAceptar", f & "5$chbValores$1=on")
         Assert.Equal(1, f_int("select active from equ_equipoatributo where id_opcionatributo=@p0 and id_atributo=@p1", p + 4, p + 5))
+        ' The empty date stays empty through the three saves.
+        Assert.Equal("", f_obj_sql("select string_agg(coalesce(equipoatributo,''),',') from equ_equipoatributo where id_atributo=@p0", p + 7))
     End Sub
 
     <Fact>
@@ -61,9 +64,12 @@ Public Class CheckListTests
         Dim w = f_web("doc_inc_checkListOT_reporte&id=" & p)
         w.s_poner("drp_check", p)
         w.f_str_evento("drp_check")
-        Assert.Equal(1, f_int("select count(*) from ""doc_documento.ot_pruebachecklist"" where active=1 and ""id_documento.ot""=@p0 and id_pruebachecklist=@p0", p))
+        ' The chosen list is linked to the work order when the report's values are saved.
+        Const STR_ENLACES As String = "select count(*) from ""doc_documento.ot_pruebachecklist"" where active=1 and ""id_documento.ot""=@p0 and id_pruebachecklist=@p0"
+        Assert.Equal(0, f_int(STR_ENLACES, p))
         s_llenarYGuardar(w, p, "txt_largo$txt_texto")
-        Assert.Equal(6, f_int("select count(*) from equ_equipoatributo where id_reportetecnico=@p0", p))
+        Assert.Equal(1, f_int(STR_ENLACES, p))
+        Assert.Equal(7, f_int("select count(*) from equ_equipoatributo where id_reportetecnico=@p0", p))
         w = f_web("doc_inc_checkListOT_reporte&id=" & p)
         w.f_str_evento("ctl$gri_check$grd_datos", "Select$0")
         s_clic(w, "bti_eliminar")
@@ -78,8 +84,12 @@ Public Class CheckListTests
                   "insert into ""doc_documento.ot_pruebachecklist""(""id_documento.ot"",id_pruebachecklist) values (@p0,@p0)", p)
         Dim w = f_web("doc_inc_checkListOT&id=" & p)
         w.f_str_evento("ctl$gri_check$grd_datos", "Select$0")
-        Assert.Matches("<input type=""image"" name=""ctl\$btiAceptar""[^>]*aspNetDisabled", w.a_str_html)
-        Assert.Matches("<input type=""image"" name=""ctl\$btiAceptar""[^>]*aspNetDisabled", f_web("doc_inc_checkListOT_reporte&id=" & p).a_str_html)
+        ' The browser can neither choose a list nor save: both are rendered disabled, here and on a report with no work order.
+        f_obj_sql("insert into ort_reportetecnico(id,eid) values (@p0+1,1)", p)
+        For Each t_str_html In {w.a_str_html, f_web("doc_inc_checkListOT_reporte&id=" & p).a_str_html, f_web("doc_inc_checkListOT_reporte&id=" & (p + 1)).a_str_html}
+            Assert.Matches("<input type=""image"" name=""ctl\$btiAceptar""[^>]*disabled=""disabled""", t_str_html)
+        Next
+        Assert.Matches("<select name=""ctl\$drp_check""[^>]*disabled=""disabled""", w.a_str_html)
     End Sub
 
     ''' <summary>Opens the control on the example page.</summary>

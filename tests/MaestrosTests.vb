@@ -3,16 +3,17 @@ Imports Xunit
 ''' <summary>forms/gen/maestros.aspx: the field choices of company 1.</summary>
 Public Class MaestrosTests
 
-    Private Shared Function f_str_marcados(ByVal p_web As Web, ByVal p_str_lista As String) As String
-        Return String.Join(",", f_lst_cajas(p_web, p_str_lista).Where(Function(n) n.Attributes.Contains("checked")).Select(Function(n) n.GetAttributeValue("value", "")))
+    ''' <summary>The labels of a list's boxes that are ticked (or, with False, not ticked).</summary>
+    Private Shared Function f_str_marcados(ByVal p_web As Web, ByVal p_str_lista As String, Optional ByVal p_bol_marcado As Boolean = True) As String
+        Return String.Join(",", f_lst_cajas(p_web, p_str_lista).Where(Function(n) n.Attributes.Contains("checked") = p_bol_marcado).Select(Function(n) n.NextSibling.InnerText))
     End Function
 
     Private Shared Function f_lst_cajas(ByVal p_web As Web, ByVal p_str_lista As String) As IEnumerable(Of HtmlAgilityPack.HtmlNode)
         Return p_web.f_nod(p_str_lista).Descendants("input")
     End Function
 
-    Private Shared Function f_str_caja(ByVal p_web As Web, ByVal p_str_lista As String, ByVal p_str_valor As String) As String
-        Return f_lst_cajas(p_web, p_str_lista).First(Function(n) n.GetAttributeValue("value", "") = p_str_valor).GetAttributeValue("name", "")
+    Private Shared Function f_str_caja(ByVal p_web As Web, ByVal p_str_lista As String, ByVal p_str_etiqueta As String) As String
+        Return f_lst_cajas(p_web, p_str_lista).First(Function(n) n.NextSibling.InnerText = p_str_etiqueta).GetAttributeValue("name", "")
     End Function
 
     Private Shared Function f_str_guardado() As String
@@ -28,7 +29,7 @@ Public Class MaestrosTests
         Dim t_web As New Web()
         ' No stored rows: every box ticked but the fields to hide; saving inserts five rows.
         t_web.f_str_abrir("forms/gen/maestros.aspx")
-        Assert.Equal(t_str_tipos, f_str_marcados(t_web, "chb_camposEquipos"))
+        Assert.Equal("Equipo,Repuesto", f_str_marcados(t_web, "chb_camposEquipos"))
         Assert.Equal("", f_str_marcados(t_web, "chb_camposSolFormn"))
         t_web.f_str_clic("btn_guardarParametros")
         Dim t_str_esperado As String = "CamposALQ=0,1,2,3,4,5,6,7|CamposEquipos=" & t_str_tipos & "|CamposOC=" & t_str_oc & "|CamposOT=" & t_str_tipos & "|CamposSolicitud=" & t_str_sol
@@ -36,14 +37,14 @@ Public Class MaestrosTests
         ' Stored rows: their ticks shown; saving updates each, the fields to hide among them.
         f_obj_sql("insert into gen_config (eid, modulo, config, valor) values (1, 'param', 'OcultarCamposSolicitud', '3')")
         t_web.f_str_abrir("forms/gen/maestros.aspx")
-        Assert.Equal(t_str_oc, f_str_marcados(t_web, "chb_camposOC"))
-        Assert.Equal("3", f_str_marcados(t_web, "chb_camposSolFormn"))
-        t_web.s_quitar(f_str_caja(t_web, "chb_camposOC", "4"))
-        t_web.s_poner(f_str_caja(t_web, "chb_camposSolFormn", "5"), "5")
+        Assert.Equal("", f_str_marcados(t_web, "chb_camposOC", False))
+        Assert.Equal("Fecha límite", f_str_marcados(t_web, "chb_camposSolFormn"))
+        t_web.s_quitar(f_str_caja(t_web, "chb_camposOC", "Fecha de pago"))
+        t_web.s_poner(f_str_caja(t_web, "chb_camposSolFormn", "Cliente"), "on")
         t_web.f_str_clic("btn_guardarParametros")
         t_web.f_str_abrir("forms/gen/maestros.aspx")
-        Assert.Equal("1,0,8,5,7,3,6,2,9,10", f_str_marcados(t_web, "chb_camposOC"))
-        Assert.Equal("3,5", f_str_marcados(t_web, "chb_camposSolFormn"))
+        Assert.Equal("Fecha de pago", f_str_marcados(t_web, "chb_camposOC", False))
+        Assert.Equal("Fecha límite,Cliente", f_str_marcados(t_web, "chb_camposSolFormn"))
         Assert.Equal(t_str_esperado.Replace("4,8", "8") & "|OcultarCamposSolicitud=3,5", f_str_guardado())
     End Sub
 End Class

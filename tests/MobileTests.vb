@@ -27,14 +27,15 @@ Public Class MobileTests
         Return f_obj_sql("select coalesce(string_agg(e.id_falla::text, ',' order by e.id_falla),'') from equ_trazabilidad t join dis_evento e on e.id=t.id_evento where t.id_reportetecnico=@p0 and t.active=@p1", p_int_rep, p_int_activo)
     End Function
 
-    ''' <summary>The fault's box in cblFallas; Nothing when not listed.</summary>
+    ''' <summary>The box labelled with the fault's name (and code) in cblFallas; Nothing when not listed.</summary>
     Private Shared Function f_nod_falla(ByVal p_web As Web, ByVal p_int_falla As Integer) As HtmlAgilityPack.HtmlNode
-        Return p_web.f_nod("cblFallas")?.Descendants("input").FirstOrDefault(Function(n) n.GetAttributeValue("value", "") = p_int_falla.ToString())
+        Dim t_str_falla As String = f_obj_sql("select falla from equ_falla where id=@p0", p_int_falla)
+        Return p_web.f_nod("cblFallas")?.Descendants("input").FirstOrDefault(Function(n) n.NextSibling.InnerText.StartsWith(t_str_falla & " - "))
     End Function
 
     Private Shared Sub s_marcar(ByVal p_web As Web, ByVal p_int_falla As Integer, ByVal p_bol As Boolean)
         Dim t_str As String = f_nod_falla(p_web, p_int_falla).GetAttributeValue("name", "")
-        If p_bol Then p_web.s_poner(t_str, p_int_falla.ToString()) Else p_web.s_quitar(t_str)
+        If p_bol Then p_web.s_poner(t_str, "on") Else p_web.s_quitar(t_str)
     End Sub
 
     Private Shared Sub s_aceptar(ByVal p_web As Web, ByVal p_str_destino As String)
@@ -44,7 +45,7 @@ Public Class MobileTests
 
     <Fact>
     Public Sub FallasDelReporte()
-        Dim t_intV_f = {"Fuga", "Ruido", "Otra"}.Select(Function(f) CInt(f_obj_sql("insert into equ_falla (falla) values (@p0) returning id", f))).ToArray()
+        Dim t_intV_f = {"Fuga de aceite", "Ruido", "Otra"}.Select(Function(f) CInt(f_obj_sql("insert into equ_falla (falla) values (@p0) returning id", f))).ToArray()
         Dim t_int_rep As Integer = f_int_reporte(True, {t_intV_f(0), t_intV_f(1)}, t_intV_f(0))
         Dim t_web As New Web()
         t_web.f_str_abrir("mobile/mob_app_rep_3.aspx?r=" & t_int_rep)

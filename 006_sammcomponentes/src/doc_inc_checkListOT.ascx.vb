@@ -64,6 +64,7 @@ Partial Class controles_doc_inc_checkListOT_reporte
 
         ' The dropdown value is the checklist id passed to every row.
         Dim _int_idAtributo As Integer = drp_check.SelectedValue
+        If _int_idAtributo > 0 Then s_asignarListaOT()
         For Each fila As GridViewRow In dtlDatos.Rows
             _str_guardar += f_str_guardarDato(fila, _int_idAtributo)
         Next
@@ -129,7 +130,6 @@ Partial Class controles_doc_inc_checkListOT_reporte
     Protected Sub drp_check_SelectedIndexChanged(sender As Object, e As EventArgs) Handles drp_check.SelectedIndexChanged
         ' The "0" prompt item is ignored and leaves the grid as it is.
         If drp_check.SelectedValue > 0 Then
-            s_asignarListaOT()
             s_enlazarAtributos()
         End If
 

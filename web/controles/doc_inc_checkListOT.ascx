@@ -7,7 +7,7 @@
 function CopiarFechas(chk, txt, ids) {
   if (!document.getElementById(chk).checked) return;
   var v = document.getElementById(txt).value;
-  for (var i = 0; i < ids.length; i++) document.getElementById(ids[i]).value = v;
+  for (var i = 0; i < ids.length; i++) { var t = document.getElementById(ids[i]); if (t) t.value = v; }
 }
 </script>
 <script runat="server">
