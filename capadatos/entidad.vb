@@ -10,13 +10,14 @@ Namespace samm_datos
     Public MustInherit Class entidad
 
         Private ReadOnly m_str_tabla As String
-        Private ReadOnly m_int_usuario As Integer
+        ''' <summary>The acting user, stored on the rows it writes.</summary>
+        Public ReadOnly Property a_int_usuario As Integer
         Private ReadOnly m_dic_valores As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
         ''' <summary>A new, empty row.</summary>
         Protected Sub New(ByVal p_str_tabla As String, ByVal p_int_usuario As Integer)
             m_str_tabla = p_str_tabla
-            m_int_usuario = p_int_usuario
+            a_int_usuario = p_int_usuario
             m_dic_valores("active") = 1
         End Sub
 
@@ -97,7 +98,7 @@ Namespace samm_datos
                     End If
                 Next
                 t_lst_columnas.AddRange({"eid", "licencia", "id_usuario"})
-                t_lst_valores.AddRange({If(String.IsNullOrEmpty(p_str_empresa), Nothing, CObj(CInt(p_str_empresa))), p_str_licencia, m_int_usuario})
+                t_lst_valores.AddRange({If(String.IsNullOrEmpty(p_str_empresa), Nothing, CObj(CInt(p_str_empresa))), p_str_licencia, a_int_usuario})
                 Dim t_str_sql As String = "insert into """ & m_str_tabla & """ (" & String.Join(",", t_lst_columnas.ConvertAll(Function(c) """" & c.ToLowerInvariant() & """")) &
                     ") values (" & String.Join(",", Enumerable.Range(0, t_lst_valores.Count).Select(Function(i) "@p" & i)) & ") returning id"
                 m_dic_valores("id") = CInt(conexion.f_obj_ejecutar(t_str_sql, p_obj_transaccion, t_lst_valores.ToArray()))
@@ -158,7 +159,7 @@ Namespace samm_datos
         ''' Selects p_str_campos (every column when empty) from p_str_origen, with the where clause,
         ''' the company filter when p_str_empresa is not empty, and the order.
         ''' </summary>
-        Protected Shared Function f_dtt_consultar(ByVal p_str_origen As String, ByVal p_str_where As String, ByVal p_str_orden As String, ByVal p_str_campos As String, ByVal p_str_empresa As String) As DataTable
+        Friend Shared Function f_dtt_consultar(ByVal p_str_origen As String, ByVal p_str_where As String, ByVal p_str_orden As String, ByVal p_str_campos As String, ByVal p_str_empresa As String) As DataTable
             Dim t_lst_valores As New List(Of Object)
             Dim t_str_sql As String = "select " & If(String.IsNullOrWhiteSpace(p_str_campos), "*", p_str_campos) & " from """ & p_str_origen & """ where " &
                 If(String.IsNullOrWhiteSpace(p_str_where), "true", "(" & p_str_where & ")") & conexion.f_str_filtroEmpresa("", p_str_empresa, t_lst_valores)

@@ -41,7 +41,9 @@ Namespace samm_controles
             End Get
         End Property
 
+        ''' <summary>Rebinds the list and keeps the chosen row when it is still listed.</summary>
         Public Sub s_enlazar()
+            Dim t_str_valor As String = drp_lista.SelectedValue
             Dim t_lst_valores As New List(Of Object) From {"%" & txt_busqueda.Text & "%"}
             Dim t_str_sql As String = "select id, " & a_str_campo & " as texto from " & a_str_tabla & " where active=1 and cast(" & a_str_campo & " as text) ilike @p0"
             If a_str_filtros <> "" Then t_str_sql &= " and (" & a_str_filtros & ")"
@@ -49,6 +51,7 @@ Namespace samm_controles
             drp_lista.DataSource = conexion.f_dtt_consultar(t_str_sql & " order by 2", "", t_lst_valores.ToArray())
             drp_lista.DataBind()
             drp_lista.Items.Insert(0, New ListItem(Resources.res_controles.seleccione, "0"))
+            If drp_lista.Items.FindByValue(t_str_valor) IsNot Nothing Then drp_lista.SelectedValue = t_str_valor
         End Sub
 
         ''' <summary>Lists its rows when first shown, unless its page has already bound it.</summary>

@@ -3,7 +3,7 @@ Public Class Reporte
     ''' <summary>
     ''' Makes the report's faults (equ_trazabilidad rows of p_dtt_trazabilidad, each through its
     ''' dis_evento's id_falla) equal the chosen ones: a chosen fault without a row gets a new event
-    ''' and row for the programming's report, work order and equipment; a row of a fault not chosen
+    ''' and row for the programming's report, work order and equipment, stored with its acting user; a row of a fault not chosen
     ''' is deactivated; the rest are kept (reactivated if needed). "" or the errors.
     ''' </summary>
     Public Shared Function f_str_guardarFallas(ByVal p_intV_fallas() As Integer, ByVal p_obj_programacion As capadatos.samm_datos.ort_programacion, ByVal p_dtt_trazabilidad As DataTable) As String
@@ -16,10 +16,10 @@ Public Class Reporte
             If t_int_activo <> CInt(t_dtr("active")) Then t_str_mensaje &= f_str_ejecutar("update equ_trazabilidad set active=@p1 where id=@p0", t_dtr("id"), t_int_activo)
         Next
         For Each t_int_falla As Integer In t_lst_pendientes.Distinct()
-            t_str_mensaje &= f_str_ejecutar("with ev as (insert into dis_evento (id_falla, eid, licencia, id_usuario) select @p0, eid, licencia, id_usuario from ort_programacion where id=@p1 returning id)" &
+            t_str_mensaje &= f_str_ejecutar("with ev as (insert into dis_evento (id_falla, eid, licencia, id_usuario) select @p0, eid, licencia, @p2 from ort_programacion where id=@p1 returning id)" &
                 " insert into equ_trazabilidad (id_evento, id_reportetecnico, id_documento, id_equipo, eid, licencia, id_usuario)" &
-                " select ev.id, p.id_reportetecnico, p.""id_documento.ot"", o.id_equipo, p.eid, p.licencia, p.id_usuario from ev, ort_programacion p left join ""doc_documento.ot"" o on o.id=p.""id_documento.ot"" where p.id=@p1",
-                t_int_falla, p_obj_programacion.a_int_id)
+                " select ev.id, p.id_reportetecnico, p.""id_documento.ot"", o.id_equipo, p.eid, p.licencia, @p2 from ev, ort_programacion p left join ""doc_documento.ot"" o on o.id=p.""id_documento.ot"" where p.id=@p1",
+                t_int_falla, p_obj_programacion.a_int_id, p_obj_programacion.a_int_usuario)
         Next
         Return t_str_mensaje
     End Function

@@ -3,20 +3,21 @@ Imports Xunit
 ''' <summary>
 ''' controles_doc_buscarDocumentos through ejemplo.aspx. Subtype 801 (requests): Pedido 1..12 open,
 ''' 13 closed, 14 cancelled, one a day from 2024-01-01; 1..3 of client 801 (branches: 1,2 Norte, 3 Sur).
-''' Subtype 802 (entries): Ingreso 1,2 open, 3 closed. 803: type 60, whose states have no move to CER.
+''' Subtype 802 (entries): Ingreso 1 open, 2 in review (a second state that may close), 3 closed. 803: type 60, whose states have no move to CER.
 ''' 804: a work-order subtype.
 ''' </summary>
 Public Class BuscarDocumentosTests
 
     Shared Sub New()
-        f_obj_sql("insert into doc_estadotipodocumento (id_tipodocumento,estadotipodocumento,estadotipodocumento_codigo,eid) values (60,'Abierto','ABI',1),(60,'Cerrado','CER',1);" &
+        f_obj_sql("insert into doc_estadotipodocumento (id_tipodocumento,estadotipodocumento,estadotipodocumento_codigo,eid) values (60,'Abierto','ABI',1),(60,'Cerrado','CER',1),(5,'Revisión B7','REV',1);" &
+            "insert into doc_estadotipodocumento_subtipodocumento (eid,id_estadotipodocumento,id_estadotipodocumento_siguiente) select 1,r.id,c.id from doc_estadotipodocumento r, doc_estadotipodocumento c where r.estadotipodocumento_codigo='REV' and c.id_tipodocumento=5 and c.estadotipodocumento_codigo='CER';" &
             "insert into doc_subtipodocumento (id,eid,subtipodocumento,prefijo,id_tipodocumento) values (801,1,'Pedido B7','PB',1),(802,1,'Ingreso B7','IB',5),(803,1,'Sin cierre B7','SC',60),(804,1,'OT B7','OT',2);" &
             "insert into ter_tercero (id,eid,tercero) values (801,1,'Cliente Uno B7'),(802,1,'Cliente Dos B7');" &
             "insert into ter_sucursal (id,eid,sucursal,id_tercero) values (801,1,'Norte B7',801),(802,1,'Sur B7',801),(803,1,'Centro B7',802);" &
             "insert into doc_documento (eid,documento,documento_numero,id_tipodocumento,id_subtipodocumento,id_estadotipodocumento,id_tercero_cliente,fecha_fh)" &
             " select 1,p||' '||n,n,t,s,(select id from doc_estadotipodocumento where id_tipodocumento=t and estadotipodocumento_codigo=c order by id limit 1),case when n<=3 then 801 else 802 end,'2024-01-01'::timestamp+(n-1)*interval '1 day'" &
             " from (select n,'Pedido' p,1 t,801 s,case n when 13 then 'CER' when 14 then 'CAN' else 'ABI' end c from generate_series(1,14) n" &
-            " union all select n,'Ingreso',5,802,case n when 3 then 'CER' else 'ABI' end from generate_series(1,3) n union all select 1,'Otro',60,803,'ABI' union all select 1,'OT',2,804,'ABI') x;" &
+            " union all select n,'Ingreso',5,802,case n when 3 then 'CER' when 2 then 'REV' else 'ABI' end from generate_series(1,3) n union all select 1,'Otro',60,803,'ABI' union all select 1,'OT',2,804,'ABI') x;" &
             "insert into ""doc_documento.solicitud"" (id,eid,""documento.solicitud"",id_sucursal) select id,1,documento,case when documento_numero<3 then 801 when documento_numero=3 then 802 else 803 end from doc_documento where id_subtipodocumento=801")
     End Sub
 
@@ -43,6 +44,11 @@ Public Class BuscarDocumentosTests
         t_web.f_str_clic("bti_aceptar")
         Assert.Equal({"Pedido 3", "Pedido 4", "Pedido 5"}, f_lst_documentos(t_web))
         Assert.Equal({"Ingreso 1", "Ingreso 2"}, f_lst_documentos(f_web(802)))
+        ' Choosing one of the states lists only its documents.
+        t_web = f_web(802)
+        t_web.s_poner("bus_estados$drp_lista", f_obj_sql("select id from doc_estadotipodocumento where estadotipodocumento_codigo='REV'"))
+        t_web.f_str_clic("bti_aceptar")
+        Assert.Equal({"Ingreso 2"}, f_lst_documentos(t_web))
         ' No closable state: nothing listed. A work order lists nothing and shows its link.
         Assert.Equal("Número de resultados:0", f_web(803).f_nod("lbl_numeroREG").InnerText)
         t_web = f_web(804)

@@ -38,7 +38,7 @@ Public Class LogicaTests
     <Fact>
     Public Sub GuardarFallas()
         Dim t_int_rep = f_int("insert into ort_reportetecnico default values")
-        Dim t_int_prog = f_int("insert into ort_programacion (id_reportetecnico,""id_documento.ot"") values (@p0,@p1)", t_int_rep, f_int("insert into ""doc_documento.ot"" (id_equipo) values (5)"))
+        Dim t_int_prog = f_int("insert into ort_programacion (id_reportetecnico,""id_documento.ot"",id_usuario) values (@p0,@p1,7)", t_int_rep, f_int("insert into ""doc_documento.ot"" (id_equipo) values (5)"))
         Dim t_intV_f = Enumerable.Range(0, 4).Select(Function(i) f_int("insert into equ_falla (falla) values ('f')")).ToArray()
         For Each t_par In {({t_intV_f(0), 1}), ({t_intV_f(1), 1}), ({t_intV_f(2), 0})}
             f_int("insert into equ_trazabilidad (id_reportetecnico,id_evento,active) values (@p2,@p0,@p1)", f_int("insert into dis_evento (id_falla) values (@p0)", t_par(0)), t_par(1), t_int_rep)
@@ -47,6 +47,8 @@ Public Class LogicaTests
         Assert.Equal("", Reporte.f_str_guardarFallas({t_intV_f(0), t_intV_f(2), t_intV_f(3)}, New capadatos.samm_datos.ort_programacion(t_int_prog, 1), t_dtt))
         Dim t_str_sql = "select string_agg(dis_evento_id_falla||':'||active||':'||id_equipo, ',' order by dis_evento_id_falla) from v_equ_trazabilidad where id_reportetecnico=@p0"
         Assert.Equal(String.Format("{0}:1:0,{1}:0:0,{2}:1:0,{3}:1:5", t_intV_f.Cast(Of Object).ToArray()), f_obj_sql(t_str_sql, t_int_rep))
+        ' The new event and row carry the acting user, not the programming's.
+        Assert.Equal("1|1", f_obj_sql("select t.id_usuario||'|'||e.id_usuario from equ_trazabilidad t join dis_evento e on e.id=t.id_evento where t.id_reportetecnico=@p0 and e.id_falla=@p1", t_int_rep, t_intV_f(3)))
     End Sub
 
     <Fact>

@@ -9,7 +9,7 @@ Public Class RemitentePopupTests
 
     <Fact>
     Public Sub RemitenteCorreo()
-        Dim t_int_rem As Integer = f_obj_sql("insert into gen_remitentecorreo (remitentecorreo, servidor, puerto, certificado, esgsuite, eid) values ('a@x.co', 'smtp.x.co', '25', 1, 0, 1) returning id")
+        Dim t_int_rem As Integer = f_obj_sql("insert into gen_remitentecorreo (remitentecorreo, servidor, puerto, certificado, esgsuite, credenciales, eid) values ('a@x.co', 'smtp.x.co', '25', 1, 0, 'mtto:Cl4ve!', 1) returning id")
         Dim t_int_env As Integer = f_obj_sql("insert into gen_enviocorreo (id_remitentecorreo, eid) values (@p0, 1) returning id", t_int_rem)
         Dim t_int_env2 As Integer = f_obj_sql("insert into gen_enviocorreo (eid) values (1) returning id")
         Dim t_lng_filas As Long = f_obj_sql("select count(*) from gen_remitentecorreo")
@@ -17,10 +17,10 @@ Public Class RemitentePopupTests
         t_web.f_str_abrir("ejemplo.aspx?control=gen_inc_remitenteCorreo&id=" & t_int_env)
         Assert.Equal("smtp.x.co", f_str_valor(t_web, "txt_correoServidor"))
         Assert.Equal("checked", t_web.f_nod("rbl_correoCertificado_0").GetAttributeValue("checked", ""))
-        ' A linked sender is updated in place.
+        ' A linked sender is updated in place and keeps its credentials.
         t_web.s_poner("txt_correoServidor", "smtp.y.co")
         t_web.f_str_clic("btn_guardar")
-        Assert.Equal("smtp.y.co", f_obj_sql("select servidor from gen_remitentecorreo where id=@p0", t_int_rem))
+        Assert.Equal("smtp.y.co|mtto:Cl4ve!", f_obj_sql("select servidor || '|' || credenciales from gen_remitentecorreo where id=@p0", t_int_rem))
         Assert.Equal(t_lng_filas, f_obj_sql("select count(*) from gen_remitentecorreo"))
         t_web.f_str_clic("imb_archivosRemitente")
         Assert.Contains("popup_ventanaNuevo('-','' ,'' ,'' ,'&t=arc&tab=gen_remitenteCorreo&id=" & t_int_rem & "');", t_web.a_str_html)

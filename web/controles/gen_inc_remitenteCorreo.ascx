@@ -11,7 +11,7 @@
     <td><asp:TextBox ID="txt_correoPuerto" runat="server" />
       <asp:RequiredFieldValidator ID="rfv_correoPuerto" runat="server" ControlToValidate="txt_correoPuerto" ValidationGroup="remitente" Text="*" /></td></tr>
   <tr><td><asp:Label ID="lbl_correoCredenciales" runat="server" CssClass="lbl" /></td>
-    <td><asp:TextBox ID="txt_correoCredenciales" runat="server" TextMode="Password" /></td></tr>
+    <td><asp:TextBox ID="txt_correoCredenciales" runat="server" /></td></tr>
   <tr><td><asp:Label ID="lbl_correoCertificado" runat="server" CssClass="lbl" /></td>
     <td><asp:RadioButtonList ID="rbl_correoCertificado" runat="server" RepeatDirection="Horizontal">
         <asp:ListItem Value="1" Text="Sí" /><asp:ListItem Value="0" Text="No" /></asp:RadioButtonList>
