@@ -4,10 +4,6 @@ Namespace samm_datos
     Public Class doc_documento_ot
         Inherits entidad
 
-        Public Sub New(ByVal p_int_usuario As Integer)
-            MyBase.New("doc_documento.ot", p_int_usuario)
-        End Sub
-
         Public Sub New(ByVal p_obj_id As Object, ByVal p_int_usuario As Integer)
             MyBase.New("doc_documento.ot", p_obj_id, p_int_usuario)
             m_obj_documento = New doc_documento(a_int_id, p_int_usuario)

@@ -4,10 +4,6 @@ Namespace samm_datos
     Public Class doc_tipoDocumento
         Inherits entidad
 
-        Public Sub New(ByVal p_int_usuario As Integer)
-            MyBase.New("doc_tipodocumento", p_int_usuario)
-        End Sub
-
         Public Sub New(ByVal p_obj_id As Object, ByVal p_int_usuario As Integer)
             MyBase.New("doc_tipodocumento", p_obj_id, p_int_usuario)
         End Sub

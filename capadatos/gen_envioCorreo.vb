@@ -4,10 +4,6 @@ Namespace samm_datos
     Public Class gen_envioCorreo
         Inherits entidad
 
-        Public Sub New(ByVal p_int_usuario As Integer)
-            MyBase.New("gen_enviocorreo", p_int_usuario)
-        End Sub
-
         Public Sub New(ByVal p_obj_id As Object, ByVal p_int_usuario As Integer)
             MyBase.New("gen_enviocorreo", p_obj_id, p_int_usuario)
         End Sub

@@ -4,10 +4,6 @@ Namespace samm_datos
     Public Class gen_moneda
         Inherits entidad
 
-        Public Sub New(ByVal p_int_usuario As Integer)
-            MyBase.New("gen_moneda", p_int_usuario)
-        End Sub
-
         Public Sub New(ByVal p_obj_id As Object, ByVal p_int_usuario As Integer)
             MyBase.New("gen_moneda", p_obj_id, p_int_usuario)
         End Sub
@@ -20,10 +16,6 @@ Namespace samm_datos
                 s_valor("abreviatura", value)
             End Set
         End Property
-
-        Public Shared Function f_dttgen_monedas(ByVal p_str_where As String, ByVal p_str_orden As String, ByVal p_str_campos As String, ByVal p_str_empresa As String) As DataTable
-            Return f_dtt_consultar("gen_moneda", p_str_where, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
 
     End Class
 

@@ -8,7 +8,7 @@ using System.Web.UI;
 namespace AjaxControlToolkit {
 
     [Flags]
-    public enum FilterTypes { Custom = 1, Numbers = 2, UppercaseLetters = 4, LowercaseLetters = 8 }
+    public enum FilterTypes { Custom = 1, Numbers = 2 }
 
     public class FilteredTextBoxExtender : Control {
 
@@ -27,8 +27,6 @@ namespace AjaxControlToolkit {
                 return;
             string validos = ValidChars;
             if ((FilterType & FilterTypes.Numbers) != 0) validos += "0123456789";
-            if ((FilterType & FilterTypes.UppercaseLetters) != 0) validos += "ABCDEFGHIJKLMNOPQRSTUVWXYZ";
-            if ((FilterType & FilterTypes.LowercaseLetters) != 0) validos += "abcdefghijklmnopqrstuvwxyz";
             Page.ClientScript.RegisterStartupScript(GetType(), target.ClientID, string.Format(
                 "document.getElementById('{0}').onkeypress=function(e){{e=e||window.event;var c=e.charCode||e.keyCode;return c<32||{1}.indexOf(String.fromCharCode(c))>=0;}};",
                 target.ClientID, HttpUtility.JavaScriptStringEncode(validos, true)), true);

@@ -3,15 +3,6 @@ Imports Xunit
 
 Public Class DatosTests
     <Fact>
-    Public Sub InsertarYCargar()
-        s_conectar()
-        Dim t_obj As New gen_moneda(1)
-        t_obj.a_str_abreviatura = "USD"
-        Assert.Equal("", t_obj.f_strInsertar("lic", "1"))
-        Assert.Equal("USD", New gen_moneda(t_obj.a_int_id, 1).a_str_abreviatura)
-    End Sub
-
-    <Fact>
     Public Sub ActualizarYDesactivar()
         s_conectar()
         Dim t_obj As New equ_equipoAtributo(1)
@@ -61,6 +52,6 @@ Public Class DatosTests
     <Fact>
     Public Sub ErrorDevuelveMensaje()
         s_conectar()
-        Assert.NotEqual("", New gen_moneda(1).f_strInsertar("lic", "x"))
+        Assert.NotEqual("", New equ_equipoAtributo(1).f_strInsertar("lic", "x"))
     End Sub
 End Class
