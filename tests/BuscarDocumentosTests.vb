@@ -10,7 +10,7 @@ Public Class BuscarDocumentosTests
 
     Shared Sub New()
         f_obj_sql("insert into doc_estadotipodocumento (id_tipodocumento,estadotipodocumento,estadotipodocumento_codigo,eid) values (60,'Abierto','ABI',1),(60,'Cerrado','CER',1),(5,'Revisión B7','REV',1);" &
-            "insert into doc_estadotipodocumento_subtipodocumento (eid,id_estadotipodocumento,id_estadotipodocumento_siguiente) select 1,r.id,c.id from doc_estadotipodocumento r, doc_estadotipodocumento c where r.estadotipodocumento_codigo='REV' and c.id_tipodocumento=5 and c.estadotipodocumento_codigo='CER';" &
+            "insert into doc_estadotipodocumento_subtipodocumento (eid,id_estadotipodocumento,id_estadotipodocumento_siguiente) select 1,r.id,c.id from doc_estadotipodocumento r, doc_estadotipodocumento c where r.estadotipodocumento_codigo='REV' and r.id_tipodocumento=5 and c.id_tipodocumento=5 and c.estadotipodocumento_codigo='CER';" &
             "insert into doc_subtipodocumento (id,eid,subtipodocumento,prefijo,id_tipodocumento) values (801,1,'Pedido B7','PB',1),(802,1,'Ingreso B7','IB',5),(803,1,'Sin cierre B7','SC',60),(804,1,'OT B7','OT',2);" &
             "insert into ter_tercero (id,eid,tercero) values (801,1,'Cliente Uno B7'),(802,1,'Cliente Dos B7');" &
             "insert into ter_sucursal (id,eid,sucursal,id_tercero) values (801,1,'Norte B7',801),(802,1,'Sur B7',801),(803,1,'Centro B7',802);" &
@@ -46,7 +46,7 @@ Public Class BuscarDocumentosTests
         Assert.Equal({"Ingreso 1", "Ingreso 2"}, f_lst_documentos(f_web(802)))
         ' Choosing one of the states lists only its documents.
         t_web = f_web(802)
-        t_web.s_poner("bus_estados$drp_lista", f_obj_sql("select id from doc_estadotipodocumento where estadotipodocumento_codigo='REV'"))
+        t_web.s_poner("bus_estados$drp_lista", f_obj_sql("select id from doc_estadotipodocumento where estadotipodocumento_codigo='REV' and id_tipodocumento=5"))
         t_web.f_str_clic("bti_aceptar")
         Assert.Equal({"Ingreso 2"}, f_lst_documentos(t_web))
         ' No closable state: nothing listed. A work order lists nothing and shows its link.
