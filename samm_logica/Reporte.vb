@@ -3,8 +3,9 @@ Public Class Reporte
     ''' <summary>
     ''' Makes the report's faults (equ_trazabilidad rows of p_dtt_trazabilidad, each through its
     ''' dis_evento's id_falla) equal the chosen ones: a chosen fault without a row gets a new event
-    ''' and row for the programming's report, work order and equipment, stored with its acting user; a row of a fault not chosen
-    ''' is deactivated; the rest are kept (reactivated if needed). "" or the errors.
+    ''' and row for the programming's report, work order and equipment, stored with its acting user;
+    ''' a row of a fault not chosen is deactivated; the rest are kept (reactivated if needed). "" or
+    ''' the errors.
     ''' </summary>
     Public Shared Function f_str_guardarFallas(ByVal p_intV_fallas() As Integer, ByVal p_obj_programacion As capadatos.samm_datos.ort_programacion, ByVal p_dtt_trazabilidad As DataTable) As String
         Dim t_str_mensaje As String = ""
