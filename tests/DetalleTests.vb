@@ -29,10 +29,6 @@ Public Class DetalleTests
         Return String.Join("|", p_web.f_nod("grd_items").Descendants("th").Select(Function(c) HtmlEntity.DeEntitize(c.InnerText).Trim()))
     End Function
 
-    Private Shared Function f_nod_opcion(ByVal p_web As Web, ByVal p_str_etiqueta As String) As HtmlNode
-        Return p_web.f_nod("chbValores").Descendants("input").First(Function(n) n.NextSibling.InnerText = p_str_etiqueta)
-    End Function
-
     Private Shared Function f_lst_spans(ByVal p_web As Web, ByVal p_str_id As String) As List(Of HtmlNode)
         Return p_web.a_doc.DocumentNode.Descendants("span").Where(Function(n) n.Id.Contains("_" & p_str_id & "_")).ToList()
     End Function
@@ -58,7 +54,7 @@ Public Class DetalleTests
         Dim t_web As New Web()
         t_web.f_str_abrir("ejemplo.aspx?control=doc_inc_detalle&id=" & t_int_doc)
         For Each t_str_etiqueta As String In {"Ítem", "Total planeado"}
-            t_web.s_poner(f_nod_opcion(t_web, t_str_etiqueta).GetAttributeValue("name", ""), "on")
+            t_web.s_poner(t_web.f_nod_caja("chbValores", t_str_etiqueta).GetAttributeValue("name", ""), "on")
         Next
         t_web.f_str_clic("bti_aceptar")
         Assert.StartsWith("Ítem|Total planeado||", f_str_cabeceras(t_web))
@@ -66,15 +62,15 @@ Public Class DetalleTests
         t_web = New Web()
         t_web.f_str_abrir("ejemplo.aspx?control=doc_inc_detalle&id=" & t_int_doc)
         Assert.Equal("Ítem|Total planeado||", f_str_cabeceras(t_web))
-        Assert.True(f_nod_opcion(t_web, "Total planeado").Attributes.Contains("checked"))
-        Assert.Equal("display:block", f_nod_opcion(t_web, "Total ejecutado").ParentNode.GetAttributeValue("style", ""))
+        Assert.True(t_web.f_nod_caja("chbValores", "Total planeado").Attributes.Contains("checked"))
+        Assert.Equal("display:block", t_web.f_nod_caja("chbValores", "Total ejecutado").ParentNode.GetAttributeValue("style", ""))
         ' Without verCosto for quotations the chooser hides the items at positions 6 and 7.
         Const STR_PERMISO As String = "update seg_perfil_funcionalidad set active = @p0 where id_perfil = 1 and id_funcionalidad in (select id from gui_funcionalidad where accion = 'verCosto' and id_tipodocumento = 4)"
         f_obj_sql(STR_PERMISO, 0)
         Try
             t_web.f_str_abrir("ejemplo.aspx?control=doc_inc_detalle&id=" & t_int_doc)
-            Assert.Equal("display:none", f_nod_opcion(t_web, "Total planeado").ParentNode.GetAttributeValue("style", ""))
-            Assert.Equal("display:none", f_nod_opcion(t_web, "Total ejecutado").ParentNode.GetAttributeValue("style", ""))
+            Assert.Equal("display:none", t_web.f_nod_caja("chbValores", "Total planeado").ParentNode.GetAttributeValue("style", ""))
+            Assert.Equal("display:none", t_web.f_nod_caja("chbValores", "Total ejecutado").ParentNode.GetAttributeValue("style", ""))
         Finally
             f_obj_sql(STR_PERMISO, 1)
             f_obj_sql("delete from gen_preferencia where preferencia = 'p_det_columnas_ejemplo'")

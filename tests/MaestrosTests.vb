@@ -13,7 +13,7 @@ Public Class MaestrosTests
     End Function
 
     Private Shared Function f_str_caja(ByVal p_web As Web, ByVal p_str_lista As String, ByVal p_str_etiqueta As String) As String
-        Return f_lst_cajas(p_web, p_str_lista).First(Function(n) n.NextSibling.InnerText = p_str_etiqueta).GetAttributeValue("name", "")
+        Return p_web.f_nod_caja(p_str_lista, p_str_etiqueta).GetAttributeValue("name", "")
     End Function
 
     Private Shared Function f_str_guardado() As String

@@ -27,10 +27,10 @@ Public Class MobileTests
         Return f_obj_sql("select coalesce(string_agg(e.id_falla::text, ',' order by e.id_falla),'') from equ_trazabilidad t join dis_evento e on e.id=t.id_evento where t.id_reportetecnico=@p0 and t.active=@p1", p_int_rep, p_int_activo)
     End Function
 
-    ''' <summary>The box labelled with the fault's name (and code) in cblFallas; Nothing when not listed.</summary>
+    ''' <summary>The box labelled with the fault's name and " - " (the test faults have no code) in cblFallas; Nothing when not listed.</summary>
     Private Shared Function f_nod_falla(ByVal p_web As Web, ByVal p_int_falla As Integer) As HtmlAgilityPack.HtmlNode
         Dim t_str_falla As String = f_obj_sql("select falla from equ_falla where id=@p0", p_int_falla)
-        Return p_web.f_nod("cblFallas")?.Descendants("input").FirstOrDefault(Function(n) n.NextSibling.InnerText.StartsWith(t_str_falla & " - "))
+        Return p_web.f_nod_caja("cblFallas", t_str_falla & " - ")
     End Function
 
     Private Shared Sub s_marcar(ByVal p_web As Web, ByVal p_int_falla As Integer, ByVal p_bol As Boolean)

@@ -51,6 +51,11 @@ Public Class Web
         Return a_doc.DocumentNode.Descendants().FirstOrDefault(Function(n) n.Id = p_str_id OrElse n.Id.EndsWith("_" & p_str_id))
     End Function
 
+    ''' <summary>The box of a check box list whose label reads p_str_etiqueta; Nothing when none.</summary>
+    Public Function f_nod_caja(ByVal p_str_lista As String, ByVal p_str_etiqueta As String) As HtmlNode
+        Return f_nod(p_str_lista)?.Descendants("input").FirstOrDefault(Function(n) n.NextSibling.InnerText = p_str_etiqueta)
+    End Function
+
     ''' <summary>The cell texts of a table's data rows (none when the table is not shown).</summary>
     Public Function f_lst_filas(ByVal p_str_id As String) As List(Of String())
         Dim t_nod As HtmlNode = f_nod(p_str_id)
