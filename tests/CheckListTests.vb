@@ -36,6 +36,14 @@ Public Class CheckListTests
         Assert.Equal(1, f_int("select active from equ_equipoatributo where id_opcionatributo=@p0 and id_atributo=@p1", p + 4, p + 5))
         ' The empty date stays empty through the three saves.
         Assert.Equal("", f_obj_sql("select string_agg(coalesce(equipoatributo,''),',') from equ_equipoatributo where id_atributo=@p0", p + 7))
+        ' A value the table refuses: the error is shown.
+        f_obj_sql("alter table equ_equipoatributo add constraint rechazo" & p & " check (equipoatributo <> 'Rechazo" & p & "')")
+        Try
+            s_clic(w, "btiAceptar", f & "2$txtValor=Rechazo" & p)
+            Assert.Contains("rechazo" & p, w.f_nod("lbl_mensaje").InnerText)
+        Finally
+            f_obj_sql("alter table equ_equipoatributo drop constraint rechazo" & p)
+        End Try
     End Sub
 
     <Fact>
@@ -43,6 +51,14 @@ Public Class CheckListTests
         Const p = 710000
         s_datos(p)
         f_obj_sql("insert into equ_equipoatributo(eid,id_atributo,id_equipo,""id_documento.ot"",id_pruebachecklist,id_reportetecnico) values (1,@p0+1,@p0,@p0,@p0,@p0)", p)
+        ' Two file rows (p+8, p+9) filled on reports p, whose folder holds a photo, and p+1, whose folder is missing.
+        f_obj_sql("insert into cat_atributo(id,eid,atributo,id_tipoatributo) values (@p0+8,1,'Foto',7),(@p0+9,1,'Plano',7);" &
+            "insert into cat_pruebachecklist_atributo(eid,id_pruebachecklist,id_atributo,orden) values (1,@p0,@p0+8,@p0+8),(1,@p0,@p0+9,@p0+9);" &
+            "insert into equ_equipoatributo(eid,id_atributo,""id_documento.ot"",id_reportetecnico) values (1,@p0+8,@p0,@p0),(1,@p0+9,@p0,@p0+1)", p)
+        Dim t_str_carpeta As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "site", "archivos", "ort_reporteTecnico")
+        IO.Directory.CreateDirectory(IO.Path.Combine(t_str_carpeta, p.ToString()))
+        IO.File.WriteAllBytes(IO.Path.Combine(t_str_carpeta, p.ToString(), "motor.png"), {1})
+        If IO.Directory.Exists(IO.Path.Combine(t_str_carpeta, (p + 1).ToString())) Then IO.Directory.Delete(IO.Path.Combine(t_str_carpeta, (p + 1).ToString()), True)
         Dim w = f_web("doc_inc_checkListOT&id=" & p)
         Assert.Contains("Lista" & p & "</option>", w.a_str_html)
         w.s_poner("drp_check", p)
@@ -51,6 +67,7 @@ Public Class CheckListTests
         w.f_str_evento("ctl$gri_check$grd_datos", "Select$0")
         Assert.Contains("popup_ventanaNuevo(&#39;doc_documento_ot&#39;,&#39;imp&#39;,null,null,&#39;&amp;id=" & p, w.a_str_html)
         Assert.Contains("ort_reporteTecnico.aspx?n=8&id=" & p & "'", w.a_str_html)
+        Assert.Matches("href=""/archivos/ort_reporteTecnico/" & p & "/motor.png""[^>]*>motor.png</a>", w.a_str_html)
         s_llenarYGuardar(w, p, "txtValor")
         s_clic(w, "bti_eliminar")
         Assert.Equal(0, f_int("select active from ""doc_documento.ot_pruebachecklist"" where id=@p0", t_int_enlace))
@@ -61,7 +78,11 @@ Public Class CheckListTests
     Public Sub ReporteTecnico()
         Const p = 720000
         s_datos(p)
+        ' With the equipment's suggested list unlinked, every list is offered and none is suggested.
+        f_obj_sql("update ""cat_catalogo.equipo_pruebachecklist"" set active=0 where id_pruebachecklist=@p0", p)
         Dim w = f_web("doc_inc_checkListOT_reporte&id=" & p)
+        Assert.False(w.f_nod("chb_mostrarSugeridos").Attributes.Contains("checked"))
+        Assert.Contains(">Lista" & p & "</option>", w.a_str_html)
         w.s_poner("drp_check", p)
         w.f_str_evento("drp_check")
         ' The chosen list is linked to the work order when the report's values are saved.

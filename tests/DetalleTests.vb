@@ -71,6 +71,16 @@ Public Class DetalleTests
             t_web.f_str_abrir("ejemplo.aspx?control=doc_inc_detalle&id=" & t_int_doc)
             Assert.Equal("display:none", t_web.f_nod_caja("chbValores", "Total planeado").ParentNode.GetAttributeValue("style", ""))
             Assert.Equal("display:none", t_web.f_nod_caja("chbValores", "Total ejecutado").ParentNode.GetAttributeValue("style", ""))
+            ' Its columns (7 and 8) stay hidden with no saved choice, with a hidden item ticked and with none ticked.
+            f_obj_sql("delete from gen_preferencia where preferencia = 'p_det_columnas_ejemplo'")
+            t_web.f_str_abrir("ejemplo.aspx?control=doc_inc_detalle&id=" & t_int_doc)
+            Assert.DoesNotMatch("Total ejecutado|Costo planeado", f_str_cabeceras(t_web))
+            Dim t_str_caja As String = t_web.f_nod_caja("chbValores", "Total ejecutado").GetAttributeValue("name", "")
+            For Each t_bol_marcada As Boolean In {True, False}
+                If t_bol_marcada Then t_web.s_poner(t_str_caja, "on") Else t_web.s_quitar(t_str_caja)
+                t_web.f_str_clic("bti_aceptar")
+                Assert.DoesNotMatch("Total ejecutado|Costo planeado", f_str_cabeceras(t_web))
+            Next
         Finally
             f_obj_sql(STR_PERMISO, 1)
             f_obj_sql("delete from gen_preferencia where preferencia = 'p_det_columnas_ejemplo'")

@@ -27,15 +27,15 @@ Public Class MaestrosTests
         Dim t_str_tipos As String = f_obj_sql("select string_agg(id::text, ',') from cat_tipocatalogo")
         Dim t_str_oc As String = "1,0,4,8,5,7,3,6,2,9,10", t_str_sol As String = String.Join(",", Enumerable.Range(0, 18))
         Dim t_web As New Web()
-        ' No stored rows: every box ticked but the fields to hide; saving inserts five rows.
+        ' No stored rows: every box ticked but the fields to hide; saving inserts six rows, one of them a field to hide.
         t_web.f_str_abrir("forms/gen/maestros.aspx")
         Assert.Equal("Equipo,Repuesto", f_str_marcados(t_web, "chb_camposEquipos"))
         Assert.Equal("", f_str_marcados(t_web, "chb_camposSolFormn"))
+        t_web.s_poner(f_str_caja(t_web, "chb_camposSolFormn", "Fecha límite"), "on")
         t_web.f_str_clic("btn_guardarParametros")
         Dim t_str_esperado As String = "CamposALQ=0,1,2,3,4,5,6,7|CamposEquipos=" & t_str_tipos & "|CamposOC=" & t_str_oc & "|CamposOT=" & t_str_tipos & "|CamposSolicitud=" & t_str_sol
-        Assert.Equal(t_str_esperado, f_str_guardado())
+        Assert.Equal(t_str_esperado & "|OcultarCamposSolicitud=3", f_str_guardado())
         ' Stored rows: their ticks shown; saving updates each, the fields to hide among them.
-        f_obj_sql("insert into gen_config (eid, modulo, config, valor) values (1, 'param', 'OcultarCamposSolicitud', '3')")
         t_web.f_str_abrir("forms/gen/maestros.aspx")
         Assert.Equal("", f_str_marcados(t_web, "chb_camposOC", False))
         Assert.Equal("Fecha límite", f_str_marcados(t_web, "chb_camposSolFormn"))

@@ -81,4 +81,28 @@ Public Class MobileTests
         Assert.Null(t_web.f_nod("cblFallas"))
         Assert.Equal("", t_web.f_nod("lblOT").InnerText)
     End Sub
+
+    <Fact>
+    Public Sub GuardadoFallidoOSinProgramacion()
+        Dim t_int_f As Integer = f_obj_sql("insert into equ_falla (falla) values ('Desgaste') returning id")
+        Dim t_int_rep As Integer = f_int_reporte(True, {t_int_f})
+        Dim t_web As New Web()
+        t_web.f_str_abrir("mobile/mob_app_rep_3.aspx?r=" & t_int_rep)
+        s_marcar(t_web, t_int_f, True)
+        ' A save the table refuses: the page stays, showing the error.
+        f_obj_sql("alter table equ_trazabilidad add constraint rechazo" & t_int_rep & " check (id_reportetecnico <> " & t_int_rep & ")")
+        Try
+            t_web.f_str_clic("btnAceptar")
+            Assert.Contains("rechazo" & t_int_rep, t_web.f_nod("lbl_mensaje").InnerText)
+        Finally
+            f_obj_sql("alter table equ_trazabilidad drop constraint rechazo" & t_int_rep)
+        End Try
+        ' A report with no programming opens, and saving or listing every fault stores nothing.
+        f_obj_sql("delete from ort_programacion where id_reportetecnico=@p0", t_int_rep)
+        t_web.f_str_abrir("mobile/mob_app_rep_3.aspx?r=" & t_int_rep)
+        t_web.s_poner("chb_fallas", "on")
+        t_web.f_str_evento("chb_fallas")
+        t_web.f_str_clic("btnAceptar")
+        Assert.Equal("", f_str_fallas(t_int_rep, 1))
+    End Sub
 End Class

@@ -84,8 +84,8 @@ Partial Class controles_doc_inc_detalle
     End Function
     ''' <summary>
     ''' Nothing is loaded or bound unless a_int_idRegistro &gt; 0. m_obj_documento and
-    ''' t_obj_subTipoDocumento live only for this request, so the permission and column methods can
-    ''' only run after this.
+    ''' t_obj_subTipoDocumento live only for this request, so the permission and column methods run
+    ''' after this, or after bti_aceptar_Click loads the document again.
     ''' </summary>
     Public Overrides Sub s_enlazar(ByVal p_id As Integer)
 
@@ -172,10 +172,10 @@ Partial Class controles_doc_inc_detalle
             Next
         End If
 
-        ' s_mostrarCheck runs after this and sets Visible on columns 5 to 8 again, so its result
-        ' is what the grid ends up showing.
-        s_permisoVerCostosYValores()
+        ' s_permisoVerCostosYValores runs last, so the columns the role may not see stay hidden
+        ' whatever s_mostrarCheck shows.
         s_mostrarCheck()
+        s_permisoVerCostosYValores()
     End Sub
     ''' <summary>
     ''' procedimiento que permite seleccionar cuales columnas se mostraran y cuales no en el grilla los lbls
@@ -499,23 +499,20 @@ Partial Class controles_doc_inc_detalle
 
     ''' <summary>
     ''' Columns 7 and 8 match INT_COLUMNA_COSTOPLA and INT_COLUMNA_COSTOEJE; 5 and 6 match
-    ''' INT_COLUMNA_VALORPLA and INT_COLUMNA_VALOREJE.
+    ''' INT_COLUMNA_VALORPLA and INT_COLUMNA_VALOREJE. It only hides them, so for a role that may
+    ''' see them the chosen columns stay as they are.
     ''' </summary>
     Private Sub s_permisoVerCostosYValores()
         Dim t_obj_segudidad As New samm_logica.Seguridad
         t_obj_segudidad.s_setPermisos(f_str_rolActual())
         'permisos de verValores y verCosto
         If t_obj_segudidad.f_bol_tienePermisoItemDocumento(CType(m_obj_documento.a_int_id_tipodocumento, samm_logica.enu_tipoDocumento), "verCosto") Then
-            grd_items.Columns(8).Visible = True
-            grd_items.Columns(7).Visible = True
         Else
             grd_items.Columns(8).Visible = False
             grd_items.Columns(7).Visible = False
         End If
 
         If t_obj_segudidad.f_bol_tienePermisoItemDocumento(CType(m_obj_documento.a_int_id_tipodocumento, samm_logica.enu_tipoDocumento), "verValores") Then
-            grd_items.Columns(6).Visible = True
-            grd_items.Columns(5).Visible = True
         Else
             grd_items.Columns(6).Visible = False
             grd_items.Columns(5).Visible = False
@@ -546,6 +543,8 @@ Partial Class controles_doc_inc_detalle
             Next
 
         End If
+        m_obj_documento = New capadatos.samm_datos.doc_documento(a_int_idRegistro, f_int_usuarioActual)
+        s_permisoVerCostosYValores()
         'guardar preferencia
         'this url
         Dim t_str_url() As String = System.Web.HttpContext.Current.Request.Url.AbsolutePath.Split("/")

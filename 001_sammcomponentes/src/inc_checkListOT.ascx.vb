@@ -37,6 +37,7 @@ Partial Class controles_doc_inc_checkListOT
         For Each dat_row In dtlDatos.Rows
             msg += f_str_guardarDato(dat_row, oCheck.a_int_id_pruebaCheckList)
         Next
+        lbl_mensaje.Text &= msg
         s_seleccionarListdeGrilla()
 
     End Sub
@@ -369,14 +370,14 @@ Partial Class controles_doc_inc_checkListOT
 
                         dtlOpcion.SelectedValue = e.Row.DataItem("id_opcionatributo")
 
-                        dtlDescripcionLista.Text = e.Row.DataItem("valor")
+                        dtlDescripcionLista.Text = strValor
 
                     Case 5 ' Seleccion multiple
                         dtlDescripcionLista = CType(e.Row.FindControl("txtDescList"), TextBox)
                         dtlDescripcionLista.Visible = True
                         dtlDescripcionLista.Attributes.Add("placeholder", web.f_str_textoDesdeArchivoRecurso("res_etiquetas_doc", "ph_detalle"))
 
-                        strDescripcion = e.Row.DataItem("valor")
+                        strDescripcion = strValor
 
                         If strDescripcion <> "" Then
                             If strDescripcion.Contains("&") Then
@@ -432,15 +433,17 @@ Partial Class controles_doc_inc_checkListOT
 
                         oReporteTecnico = New capadatos.samm_datos.doc_documento_ot(Me.a_int_idRegistro, web.f_int_usuarioActual())
 
-                        dtt_reporteTecnico = capadatos.samm_datos.equ_equipoAtributo.f_dttequ_equipoAtributos(" [id_documento.ot] = " & oReporteTecnico.a_int_id & " and id_atributo = " & 7 & " ", "", "", "01")
+                        dtt_reporteTecnico = capadatos.samm_datos.equ_equipoAtributo.f_dttequ_equipoAtributos(" [id_documento.ot] = " & oReporteTecnico.a_int_id & " and id_atributo = " & e.Row.DataItem("id_atributo") & " ", "", "", web.f_str_empresaActual("equ_equipoAtributo"))
                         If dtt_reporteTecnico.Rows.Count > 0 Then
 
                             If dtt_reporteTecnico.Rows(0)("id_reporteTecnico") > 0 Then
                                 f_str_direccion = "../../archivos/ort_reporteTecnico/" & dtt_reporteTecnico.Rows(0)("id_reporteTecnico")
                                 dtt_archivos = web.f_dtt_archivosXcarpeta(f_str_direccion)
-                                hipArchivo.Visible = True
-                                hipArchivo.Text = dtt_archivos.Rows(0)("archivo")
-                                hipArchivo.NavigateUrl = dtt_archivos.Rows(0)("link")
+                                If dtt_archivos.Rows.Count > 0 Then
+                                    hipArchivo.Visible = True
+                                    hipArchivo.Text = dtt_archivos.Rows(0)("archivo")
+                                    hipArchivo.NavigateUrl = dtt_archivos.Rows(0)("link")
+                                End If
                             End If
 
                         End If

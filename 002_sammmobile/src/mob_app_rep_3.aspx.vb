@@ -30,6 +30,7 @@ Partial Public Class mob_app_rep_3
     Public Sub s_cargarcontroles()
         Dim r As New ort_reporteTecnico(CInt(Request.QueryString("r")), -1)
         Dim dtt_programacion As DataTable = ort_programacion.f_dttort_programaciones("id_reporteTecnico=" & r.a_int_id, "", "", web.f_str_empresaActual())
+        If dtt_programacion.Rows.Count = 0 Then Exit Sub
         Dim doc_ot As New doc_documento_ot(dtt_programacion.Rows(0)("id_documento.ot"), -1)
         lblOT.Text = doc_ot.a_str_prefijo & " - " & doc_ot.a_int_documento_numero
         lblCliente.Text = New ter_tercero(doc_ot.a_int_id_tercero_cliente, -1).a_str_tercero
@@ -62,11 +63,13 @@ Partial Public Class mob_app_rep_3
         If dtt_programacion.Rows.Count > 0 Then
             prog = New ort_programacion(CInt(dtt_programacion.Rows(0)("id")), web.f_int_usuarioActual)
         End If
+        If prog Is Nothing Then Exit Sub
         dtt_programacion = Nothing
         doc_ot = New doc_documento_ot(prog.a_int_id_documento_ot, web.f_int_usuarioActual)
         dtt_trazabilidad = equ_trazabilidad.f_dttequ_trazabilidades(" id_reporteTecnico=" & f_int_reporteActual() & " and id_documento= " & prog.a_int_id_documento_ot & " and id_equipo=" & doc_ot.a_int_id_equipo, "", "id,id_evento ", web.f_str_empresaActual)
         str_mensaje = samm_logica.Reporte.f_str_guardarFallas(f_intV_listaFallas(), prog, dtt_trazabilidad)
-        If p_bol_redireccionar Then
+        lbl_mensaje.Text = str_mensaje
+        If p_bol_redireccionar AndAlso str_mensaje = "" Then
             Dim r As New ort_reporteTecnico(CInt(Request.QueryString("r")), -1)
             Dim dtt_programacionReporte As DataTable = ort_programacion.f_dttort_programaciones("id_reporteTecnico=" & r.a_int_id, "", "", web.f_str_empresaActual())
             Dim equipo As New equ_equipo(doc_ot.a_int_id_equipo, -1)
@@ -96,6 +99,7 @@ Partial Public Class mob_app_rep_3
         s_guardarFallas(False)
         Dim r As New ort_reporteTecnico(CInt(Request.QueryString("r")), -1)
         Dim dtt_programacion As DataTable = ort_programacion.f_dttort_programaciones("id_reporteTecnico=" & r.a_int_id, "", "", web.f_str_empresaActual())
+        If dtt_programacion.Rows.Count = 0 Then Exit Sub
         Dim doc_ot As New doc_documento_ot(dtt_programacion.Rows(0)("id_documento.ot"), -1)
         Dim equipo As New equ_equipo(doc_ot.a_int_id_equipo, -1)
         s_cargarfallas(0, (New cat_catalogo_equipo(equipo.a_int_id_catalogo_equipo, -1)).a_int_id_familia, chb_fallas.Checked)

@@ -261,8 +261,8 @@ namespace samm_web {
             else
             {
                 // This is the first save for the company. It inserts CamposEquipos, CamposOT,
-                // CamposOC, CamposSolicitud and CamposALQ, in that order, using the same
-                // comma-join rule as above. OcultarCamposSolicitud is not among them.
+                // CamposOC, CamposSolicitud, CamposALQ and OcultarCamposSolicitud, in that order,
+                // using the same comma-join rule as above.
                 string valor = "";
                 foreach (System.Web.UI.WebControls.ListItem item in this.chb_camposEquipos.Items)
                     if (item.Selected)
@@ -297,6 +297,13 @@ namespace samm_web {
                         valor += "," + item.Value;
                 valor = (valor != "") ? valor.Substring(1) : "";
                 s_insertarConfig("param", "CamposALQ", valor);
+
+                valor = "";
+                foreach (System.Web.UI.WebControls.ListItem item in this.chb_camposSolFormn.Items)
+                    if (item.Selected)
+                        valor += "," + item.Value;
+                valor = (valor != "") ? valor.Substring(1) : "";
+                s_insertarConfig("param", "OcultarCamposSolicitud", valor);
             }
         }
 

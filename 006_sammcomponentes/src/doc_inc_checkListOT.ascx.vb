@@ -68,6 +68,7 @@ Partial Class controles_doc_inc_checkListOT_reporte
         For Each fila As GridViewRow In dtlDatos.Rows
             _str_guardar += f_str_guardarDato(fila, _int_idAtributo)
         Next
+        lbl_mensaje.Text += _str_guardar
         ' Rebinding reloads the grid from the stored values so it matches what was just saved.
         s_enlazarAtributos()
 
@@ -393,7 +394,7 @@ Partial Class controles_doc_inc_checkListOT_reporte
                         ' The "0" prompt from s_bindControl lets an unset option select. Any other
                         ' id must be among the attribute's options.
                         _drp.SelectedValue = e.Row.DataItem("id_opcionatributo")
-                        _txt_descList.Text = e.Row.DataItem("valor")
+                        _txt_descList.Text = valorRecuperado
                     Case 5 'tabla_general
                         _txt_descList.Visible = True
                         _txt_descList.Attributes.Add("placeholder", web.f_str_textoDesdeArchivoRecurso("res_etiquetas_doc", "ph_detalle"))
@@ -654,7 +655,7 @@ Partial Class controles_doc_inc_checkListOT_reporte
 
         ' Returns the same id and lista columns as f_dtt_checkTodos, so drp_check binds either one
         ' the same way.
-        Dim _dtt As DataTable = capadatos.samm_datos.cat_catalogo_equipo_pruebaCheckList.f_dttcat_catalogo_equipo_pruebaCheckListes("[id_catalogo.equipo]=" & New capadatos.samm_datos.equ_equipo(m_int_idEquipo, web.f_int_usuarioActual()).a_int_id_catalogo_equipo, "", "id_pruebaCheckList as id,cat_pruebaCheckList_pruebaCheckList as lista", web.f_str_empresaActual("cat_catalogo.equipo"))
+        Dim _dtt As DataTable = capadatos.samm_datos.cat_catalogo_equipo_pruebaCheckList.f_dttcat_catalogo_equipo_pruebaCheckListes("active=1 and [id_catalogo.equipo]=" & New capadatos.samm_datos.equ_equipo(m_int_idEquipo, web.f_int_usuarioActual()).a_int_id_catalogo_equipo, "", "id_pruebaCheckList as id,cat_pruebaCheckList_pruebaCheckList as lista", web.f_str_empresaActual("cat_catalogo.equipo"))
         Return _dtt
 
     End Function
