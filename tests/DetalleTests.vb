@@ -64,6 +64,11 @@ Public Class DetalleTests
         Assert.Equal("Ítem|Total planeado||", f_str_cabeceras(t_web))
         Assert.True(t_web.f_nod_caja("chbValores", "Total planeado").Attributes.Contains("checked"))
         Assert.Equal("display:block", t_web.f_nod_caja("chbValores", "Total ejecutado").ParentNode.GetAttributeValue("style", ""))
+        ' A single chosen column is kept too.
+        t_web.s_quitar(t_web.f_nod_caja("chbValores", "Total planeado").GetAttributeValue("name", ""))
+        t_web.f_str_clic("bti_aceptar")
+        t_web.f_str_abrir("ejemplo.aspx?control=doc_inc_detalle&id=" & t_int_doc)
+        Assert.Equal("Ítem||", f_str_cabeceras(t_web))
         ' Without verCosto for quotations the chooser hides the items at positions 6 and 7.
         Const STR_PERMISO As String = "update seg_perfil_funcionalidad set active = @p0 where id_perfil = 1 and id_funcionalidad in (select id from gui_funcionalidad where accion = 'verCosto' and id_tipodocumento = 4)"
         f_obj_sql(STR_PERMISO, 0)

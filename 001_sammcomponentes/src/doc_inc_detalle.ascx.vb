@@ -321,9 +321,7 @@ Partial Class controles_doc_inc_detalle
             End If
         End If
 
-        ' A saved preference with exactly one column also lands here, so it shows the defaults
-        ' rather than that single column.
-        If (String.IsNullOrEmpty(t_lst_tempSplit(0)) AndAlso Not t_bol_hayCambios) OrElse t_lst_tempSplit.Length = 1 Then            'primera vez
+        If (String.IsNullOrEmpty(t_lst_tempSplit(0)) AndAlso Not t_bol_hayCambios) Then            'primera vez
             ' The upper bound is inclusive. With 19 items this sets columns 0 through 19, so
             ' grd_items needs at least Items.Count + 1 columns.
             For intCol = 0 To chbValores.Items.Count
