@@ -1,5 +1,8 @@
 Imports capadatos.samm_datos
 
+' The test classes share one database and pick new ids as max + 1, so they run one at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>Points the data layer at the test database that run.sh starts (SAMM_CONEXION).</summary>
 Public Module BaseDatos
     Public Sub s_conectar()
