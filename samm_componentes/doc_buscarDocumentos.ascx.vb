@@ -303,16 +303,16 @@ Partial Class controles_doc_buscarDocumentos
                 l_str_filtro += " and [id_estadoTipoDocumento] =" & bus_estados.ValorSeleccionado
             End If
             If Not fec_fecha_fh.Texto = "" Then
-                l_str_filtro += " and [fecha_fh] >= " & capadatos.samm_datos.Quavavan.f_str_fechaBD_hora(fec_fecha_fh.FechaSeleccionada)
+                l_str_filtro += " and [fecha_fh] >= " & capadatos.samm_datos.formatoBD.f_str_fechaBD_hora(fec_fecha_fh.FechaSeleccionada)
             End If
             If Not fec_fecha_fh_bus.Texto = "" Then
-                l_str_filtro += " and [fecha_fh] <= " & capadatos.samm_datos.Quavavan.f_str_fechaBD_hora(fec_fecha_fh_bus.FechaSeleccionada)
+                l_str_filtro += " and [fecha_fh] <= " & capadatos.samm_datos.formatoBD.f_str_fechaBD_hora(fec_fecha_fh_bus.FechaSeleccionada)
             End If
             If Not fec_fechaSugerida_fh.Texto = "" Then
-                l_str_filtro += " and [fechaSugerida_fh] >= " & capadatos.samm_datos.Quavavan.f_str_fechaBD_hora(fec_fechaSugerida_fh.FechaSeleccionada)
+                l_str_filtro += " and [fechaSugerida_fh] >= " & capadatos.samm_datos.formatoBD.f_str_fechaBD_hora(fec_fechaSugerida_fh.FechaSeleccionada)
             End If
             If Not fec_fechaSugerida_fh_bus.Texto = "" Then
-                l_str_filtro += " and [fechaSugerida_fh] <= " & capadatos.samm_datos.Quavavan.f_str_fechaBD_hora(fec_fechaSugerida_fh_bus.FechaSeleccionada)
+                l_str_filtro += " and [fechaSugerida_fh] <= " & capadatos.samm_datos.formatoBD.f_str_fechaBD_hora(fec_fechaSugerida_fh_bus.FechaSeleccionada)
             End If
             If bus_tercero_cliente.ValorSeleccionado > 0 Then
                 l_str_filtro += " and [id_tercero_cliente] =" & bus_tercero_cliente.ValorSeleccionado
@@ -352,16 +352,16 @@ Partial Class controles_doc_buscarDocumentos
                     l_str_filtro += " and [id_estadoTipoDocumento] =" & bus_estados.ValorSeleccionado
                 End If
                 If Not fec_fecha_fh.Texto = "" Then
-                    l_str_filtro += " and [fecha_fh] >= " & capadatos.samm_datos.Quavavan.f_str_fechaBD_hora(fec_fecha_fh.FechaSeleccionada)
+                    l_str_filtro += " and [fecha_fh] >= " & capadatos.samm_datos.formatoBD.f_str_fechaBD_hora(fec_fecha_fh.FechaSeleccionada)
                 End If
                 If Not fec_fecha_fh_bus.Texto = "" Then
-                    l_str_filtro += " and [fecha_fh] <= " & capadatos.samm_datos.Quavavan.f_str_fechaBD_hora(fec_fecha_fh_bus.FechaSeleccionada)
+                    l_str_filtro += " and [fecha_fh] <= " & capadatos.samm_datos.formatoBD.f_str_fechaBD_hora(fec_fecha_fh_bus.FechaSeleccionada)
                 End If
                 If Not fec_fechaSugerida_fh.Texto = "" Then
-                    l_str_filtro += " and [fechaSugerida_fh] >= " & capadatos.samm_datos.Quavavan.f_str_fechaBD_hora(fec_fechaSugerida_fh.FechaSeleccionada)
+                    l_str_filtro += " and [fechaSugerida_fh] >= " & capadatos.samm_datos.formatoBD.f_str_fechaBD_hora(fec_fechaSugerida_fh.FechaSeleccionada)
                 End If
                 If Not fec_fechaSugerida_fh_bus.Texto = "" Then
-                    l_str_filtro += " and [fechaSugerida_fh] <= " & capadatos.samm_datos.Quavavan.f_str_fechaBD_hora(fec_fechaSugerida_fh_bus.FechaSeleccionada)
+                    l_str_filtro += " and [fechaSugerida_fh] <= " & capadatos.samm_datos.formatoBD.f_str_fechaBD_hora(fec_fechaSugerida_fh_bus.FechaSeleccionada)
                 End If
                 If bus_tercero_cliente.ValorSeleccionado > 0 Then
                     l_str_filtro += " and [id_tercero_cliente] =" & bus_tercero_cliente.ValorSeleccionado
