@@ -271,7 +271,7 @@ Partial Class controles_doc_inc_detalle
 
         'si es un documento cotizacion no se enviara la columa cantidad pedir/
         If New capadatos.samm_datos.doc_documento(a_int_idRegistro, f_int_usuarioActual).a_int_id_tipodocumento <> 2 Then
-            t_list_predeterminadas.Add(17)
+            t_list_predeterminadas.Add(INT_COD_CANTIDADPEDIR)
         End If
 
 
@@ -451,7 +451,7 @@ Partial Class controles_doc_inc_detalle
             t_adjuntos.str_nombre_tabla = "doc_itemDocumento"
             t_adjuntos.int_id_documento = t_int_filas
             t_adjuntos.str_tabla = "doc_itemDocumento"
-            t_adjuntos.s_enlazar(CInt(a_int_idRegistro))
+            t_adjuntos.s_enlazar(a_int_idRegistro)
         Next
     End Sub
 
@@ -496,24 +496,20 @@ Partial Class controles_doc_inc_detalle
     End Sub
 
     ''' <summary>
-    ''' Columns 7 and 8 match INT_COLUMNA_COSTOPLA and INT_COLUMNA_COSTOEJE; 5 and 6 match
-    ''' INT_COLUMNA_VALORPLA and INT_COLUMNA_VALOREJE. It only hides them, so for a role that may
-    ''' see them the chosen columns stay as they are.
+    ''' It only hides columns, so for a role that may see them the chosen columns stay as they are.
     ''' </summary>
     Private Sub s_permisoVerCostosYValores()
         Dim t_obj_segudidad As New samm_logica.Seguridad
         t_obj_segudidad.s_setPermisos(f_str_rolActual())
         'permisos de verValores y verCosto
-        If t_obj_segudidad.f_bol_tienePermisoItemDocumento(CType(m_obj_documento.a_int_id_tipodocumento, samm_logica.enu_tipoDocumento), "verCosto") Then
-        Else
-            grd_items.Columns(8).Visible = False
-            grd_items.Columns(7).Visible = False
+        If Not t_obj_segudidad.f_bol_tienePermisoItemDocumento(CType(m_obj_documento.a_int_id_tipodocumento, samm_logica.enu_tipoDocumento), "verCosto") Then
+            grd_items.Columns(INT_COLUMNA_COSTOEJE).Visible = False
+            grd_items.Columns(INT_COLUMNA_COSTOPLA).Visible = False
         End If
 
-        If t_obj_segudidad.f_bol_tienePermisoItemDocumento(CType(m_obj_documento.a_int_id_tipodocumento, samm_logica.enu_tipoDocumento), "verValores") Then
-        Else
-            grd_items.Columns(6).Visible = False
-            grd_items.Columns(5).Visible = False
+        If Not t_obj_segudidad.f_bol_tienePermisoItemDocumento(CType(m_obj_documento.a_int_id_tipodocumento, samm_logica.enu_tipoDocumento), "verValores") Then
+            grd_items.Columns(INT_COLUMNA_VALOREJE).Visible = False
+            grd_items.Columns(INT_COLUMNA_VALORPLA).Visible = False
         End If
         
     End Sub
