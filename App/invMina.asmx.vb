@@ -15,7 +15,6 @@ Public Class invMina
         Dim dtt_disponibilidad As DataTable
 
         Dim chl_chaneme As interfaces.IDAE.interfaces.ASW.chaneme = New interfaces.IDAE.interfaces.ASW.chaneme()
-        dtt_disponibilidad = New DataTable()
         ' The shared component takes the template first and the references second, the reverse of
         ' this method's parameter order.
         dtt_disponibilidad = chl_chaneme.f_dtt_datos(p_str_plantillas, p_str_referencia)

@@ -122,7 +122,7 @@ Partial Class controles_doc_inc_checkListOT
         End If
         If strGuiones <> "" Then
             strGuiones = strGuiones.Remove(0, 1)
-            Me.chb_fechas.Attributes("onclick") = "javascript:CopiarFechas('" & Me.chb_fechas.ClientID & "','" & CType(Me.FechaCopia.FindControl("txt_fecha"), System.Web.UI.WebControls.TextBox).ClientID & "',[" & strGuiones & "])"
+            Me.chb_fechas.Attributes("onclick") = "javascript:CopiarFechas('" & Me.chb_fechas.ClientID & "','" & Me.FechaCopia.FindControl("txt_fecha").ClientID & "',[" & strGuiones & "])"
         End If
         Me.chb_fechas.Visible = True
         Me.FechaCopia.Visible = True
@@ -413,8 +413,6 @@ Partial Class controles_doc_inc_checkListOT
                         txtValorNumerico = CType(e.Row.FindControl("txtValorNumerico"), TextBox)
                         txtValorNumerico.Visible = True
                         txtValorNumerico.Text = strValor.Replace(",", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator).Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator)
-
-                        Call String.Format("{0:F}", txtValorNumerico.Text)
 
                     Case 1 ' texto corto
                         dtlValorTexto = CType(e.Row.FindControl("txtValor"), TextBox)

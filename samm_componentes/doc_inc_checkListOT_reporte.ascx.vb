@@ -63,10 +63,10 @@ Partial Class controles_doc_inc_checkListOT_reporte
         Dim _str_guardar As String = ""
 
         ' The dropdown value is the checklist id passed to every row.
-        Dim _int_idAtributo As Integer = drp_check.SelectedValue
-        If _int_idAtributo > 0 Then s_asignarListaOT()
+        Dim _int_idCheck As Integer = drp_check.SelectedValue
+        If _int_idCheck > 0 Then s_asignarListaOT()
         For Each fila As GridViewRow In dtlDatos.Rows
-            _str_guardar += f_str_guardarDato(fila, _int_idAtributo)
+            _str_guardar += f_str_guardarDato(fila, _int_idCheck)
         Next
         lbl_mensaje.Text += _str_guardar
         ' Rebinding reloads the grid from the stored values so it matches what was just saved.
@@ -81,7 +81,7 @@ Partial Class controles_doc_inc_checkListOT_reporte
         If t_idCheck > 0 Then
 
             ' A newly shown checklist starts with the copy date cleared and unchecked.
-            CType(FechaCopia, samm_controles.controles_general_fechaAvanzada).FechaSeleccionada = Nothing
+            FechaCopia.FechaSeleccionada = Nothing
             chb_fechas.Checked = False
             Dim _dtt As DataTable = samm_logica.Equipo.f_dtt_atributosCheckList(m_int_idCheck, web.f_str_empresaActual("cat_atributo"), m_int_idEquipo, m_int_idDocumento, a_int_idRegistro, TriState.UseDefault)
             ' DataKeyNames must be "id": f_str_guardarDato reads the row's DataKeys to choose
@@ -305,7 +305,7 @@ Partial Class controles_doc_inc_checkListOT_reporte
         If e.Row.RowType = DataControlRowType.DataRow Then
             Dim dataItem = e.Row.DataItem
             ' A null valor is shown as an empty string.
-            Dim ocultar As Boolean = If(dataItem("valor").GetType().ToString().ToLower() = "system.dbnull", True, False)
+            Dim ocultar As Boolean = dataItem("valor").GetType().ToString().ToLower() = "system.dbnull"
             Dim valorRecuperado As String = IIf(ocultar, "", e.Row.DataItem("valor"))
 
             Dim rfvTexto As RequiredFieldValidator = CType(e.Row.FindControl("rfv_texto"), RequiredFieldValidator)

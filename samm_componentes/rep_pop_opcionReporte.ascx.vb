@@ -123,7 +123,7 @@ Partial Class controles_rep_pop_opcionReporte
         End If
 
         With m_rep_opcionReporte
-            .a_bol_defecto = CBool(IIf(CDbl(rbl_defecto.SelectedValue) = 1, True, False))
+            .a_bol_defecto = (CDbl(rbl_defecto.SelectedValue) = 1)
             .a_str_opcionReporte = txt_opcionReporte.Text
             .a_str_opcionReporte_codigo = txt_opcionCodigo.Text
             .a_int_id_reporte = CInt(a_obj_pop.a_str_parametro.Split("|")(2))

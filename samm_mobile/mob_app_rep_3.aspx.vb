@@ -64,7 +64,6 @@ Partial Public Class mob_app_rep_3
             prog = New ort_programacion(CInt(dtt_programacion.Rows(0)("id")), web.f_int_usuarioActual)
         End If
         If prog Is Nothing Then Exit Sub
-        dtt_programacion = Nothing
         doc_ot = New doc_documento_ot(prog.a_int_id_documento_ot, web.f_int_usuarioActual)
         dtt_trazabilidad = equ_trazabilidad.f_dttequ_trazabilidades(" id_reporteTecnico=" & f_int_reporteActual() & " and id_documento= " & prog.a_int_id_documento_ot & " and id_equipo=" & doc_ot.a_int_id_equipo, "", "id,id_evento ", web.f_str_empresaActual)
         str_mensaje = samm_logica.Reporte.f_str_guardarFallas(f_intV_listaFallas(), prog, dtt_trazabilidad)

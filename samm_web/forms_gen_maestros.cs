@@ -16,17 +16,17 @@ namespace samm_web {
             tb = new System.Data.DataTable();
             tb.Columns.Add("id", typeof(string));
             tb.Columns.Add("tt", typeof(string));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_equipo_id_tercero_comprador"), Conversions.ToString(1));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_fechasugerida_fh"), Conversions.ToString(0));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_ordencompra_fechapago_ff"), Conversions.ToString(4));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "cat_listaprecio_porcentajedescuento"), Conversions.ToString(8));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_ordencompra_id_formapago"), Conversions.ToString(5));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_iva"), Conversions.ToString(7));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "dis_evento_catalogo_observaciones"), Conversions.ToString(3));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_subtotal"), Conversions.ToString(6));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_ordenCompra_id_sucursal"), Conversions.ToString(2));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_total"), Conversions.ToString(9));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_documento_codigo"), Conversions.ToString(10));
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_equipo_id_tercero_comprador"), "1");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_fechasugerida_fh"), "0");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_ordencompra_fechapago_ff"), "4");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "cat_listaprecio_porcentajedescuento"), "8");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_ordencompra_id_formapago"), "5");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_iva"), "7");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "dis_evento_catalogo_observaciones"), "3");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_subtotal"), "6");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_ordenCompra_id_sucursal"), "2");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_total"), "9");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_documento_codigo"), "10");
             return tb;
         }
 
@@ -39,24 +39,24 @@ namespace samm_web {
             tb = new System.Data.DataTable();
             tb.Columns.Add("id", typeof(string));
             tb.Columns.Add("tt", typeof(string));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_documento_codigo"), Conversions.ToString(0));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_fecha_fh"), Conversions.ToString(1));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_id_prioridaddocumento"), Conversions.ToString(2));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_fechalimite_fh"), Conversions.ToString(3));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_fechasugerida_fh"), Conversions.ToString(4));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_id_tercero_cliente"), Conversions.ToString(5));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_id_sucursal"), Conversions.ToString(6));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_id_zona"), Conversions.ToString(7));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_contacto_id_contacto"), Conversions.ToString(8));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_solicitante"), Conversions.ToString(9));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_contacto_cargo"), Conversions.ToString(10));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_direccion"), Conversions.ToString(11));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_telefono"), Conversions.ToString(12));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_fax"), Conversions.ToString(13));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_email"), Conversions.ToString(14));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_id_departamentosolicitud"), Conversions.ToString(15));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_id_mediosolicitud"), Conversions.ToString(16));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_id_tercero_proveedor"), Conversions.ToString(17));
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_documento_codigo"), "0");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_fecha_fh"), "1");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_id_prioridaddocumento"), "2");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_fechalimite_fh"), "3");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_fechasugerida_fh"), "4");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_id_tercero_cliente"), "5");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_id_sucursal"), "6");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_id_zona"), "7");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_contacto_id_contacto"), "8");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_solicitante"), "9");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_contacto_cargo"), "10");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_direccion"), "11");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_telefono"), "12");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_fax"), "13");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_email"), "14");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_id_departamentosolicitud"), "15");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_solicitud_id_mediosolicitud"), "16");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_id_tercero_proveedor"), "17");
             return tb;
         }
 
@@ -69,14 +69,14 @@ namespace samm_web {
             tb = new System.Data.DataTable();
             tb.Columns.Add("id", typeof(string));
             tb.Columns.Add("tt", typeof(string));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_alquiler_prioridad"), Conversions.ToString(0));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_fechalimite_fh"), Conversions.ToString(1));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_alquiler_codigo"), Conversions.ToString(2));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_fechacompromiso_ff"), Conversions.ToString(3));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_fechafin_ff"), Conversions.ToString(4));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_tipofactura"), Conversions.ToString(5));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_observaciones"), Conversions.ToString(6));
-            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "gas_gasto_id_usuario_asignado"), Conversions.ToString(7));
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_alquiler_prioridad"), "0");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_fechalimite_fh"), "1");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_alquiler_codigo"), "2");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_fechacompromiso_ff"), "3");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_fechafin_ff"), "4");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_tipofactura"), "5");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "equ_alquiler_observaciones"), "6");
+            s_agregarATabla(ref tb, web.f_str_textoDesdeArchivoRecurso("res_metadata", "gas_gasto_id_usuario_asignado"), "7");
             return tb;
         }
 
@@ -330,7 +330,7 @@ namespace samm_web {
             foreach (System.Web.UI.WebControls.ListItem item in cbl.Items)
                 if (item.Selected)
                     str += "," + item.Value;
-            if (str != "") str = str.Substring(1).ToString();
+            if (str != "") str = str.Substring(1);
             return str;
         }
 
