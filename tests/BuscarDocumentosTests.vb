@@ -9,11 +9,11 @@ Imports Xunit
 Public Class BuscarDocumentosTests
 
     Shared Sub New()
-        f_obj_sql("insert into doc_estadotipodocumento (id_tipodocumento,estadotipodocumento,estadotipodocumento_codigo,eid) values (60,'Abierto','ABI',1),(60,'Cerrado','CER',1),(5,'Revisión B7','REV',1);" &
+        f_obj_sql("insert into doc_estadotipodocumento (id_tipodocumento,estadotipodocumento,estadotipodocumento_codigo,eid) values (60,'Abierto','ABI',1),(60,'Cerrado','CER',1),(5,'Revisión','REV',1);" &
             "insert into doc_estadotipodocumento_subtipodocumento (eid,id_estadotipodocumento,id_estadotipodocumento_siguiente) select 1,r.id,c.id from doc_estadotipodocumento r, doc_estadotipodocumento c where r.estadotipodocumento_codigo='REV' and r.id_tipodocumento=5 and c.id_tipodocumento=5 and c.estadotipodocumento_codigo='CER';" &
-            "insert into doc_subtipodocumento (id,eid,subtipodocumento,prefijo,id_tipodocumento) values (801,1,'Pedido B7','PB',1),(802,1,'Ingreso B7','IB',5),(803,1,'Sin cierre B7','SC',60),(804,1,'OT B7','OT',2);" &
-            "insert into ter_tercero (id,eid,tercero) values (801,1,'Cliente Uno B7'),(802,1,'Cliente Dos B7');" &
-            "insert into ter_sucursal (id,eid,sucursal,id_tercero) values (801,1,'Norte B7',801),(802,1,'Sur B7',801),(803,1,'Centro B7',802);" &
+            "insert into doc_subtipodocumento (id,eid,subtipodocumento,prefijo,id_tipodocumento) values (801,1,'Pedido','PB',1),(802,1,'Ingreso','IB',5),(803,1,'Sin cierre','SC',60),(804,1,'OT','OT',2);" &
+            "insert into ter_tercero (id,eid,tercero) values (801,1,'Cliente Uno'),(802,1,'Cliente Dos');" &
+            "insert into ter_sucursal (id,eid,sucursal,id_tercero) values (801,1,'Norte',801),(802,1,'Sur',801),(803,1,'Centro',802);" &
             "insert into doc_documento (eid,documento,documento_numero,id_tipodocumento,id_subtipodocumento,id_estadotipodocumento,id_tercero_cliente,fecha_fh)" &
             " select 1,p||' '||n,n,t,s,(select id from doc_estadotipodocumento where id_tipodocumento=t and estadotipodocumento_codigo=c order by id limit 1),case when n<=3 then 801 else 802 end,'2024-01-01'::timestamp+(n-1)*interval '1 day'" &
             " from (select n,'Pedido' p,1 t,801 s,case n when 13 then 'CER' when 14 then 'CAN' else 'ABI' end c from generate_series(1,14) n" &
@@ -61,7 +61,7 @@ Public Class BuscarDocumentosTests
         Dim t_web As Web = f_web(801)
         t_web.s_poner("bus_tercero_cliente$drp_lista", "801")
         t_web.f_str_evento("bus_tercero_cliente$drp_lista")
-        Assert.Equal({"Seleccione", "Norte B7", "Sur B7"}, t_web.f_nod("bus_tercero_sucursal_drp_lista").Descendants("option").Select(Function(o) o.InnerText))
+        Assert.Equal({"Seleccione", "Norte", "Sur"}, t_web.f_nod("bus_tercero_sucursal_drp_lista").Descendants("option").Select(Function(o) o.InnerText))
         t_web.s_poner("bus_tercero_sucursal$drp_lista", "801")
         t_web.f_str_clic("bti_aceptar")
         Assert.Equal({"Pedido 1", "Pedido 2"}, f_lst_documentos(t_web))
