@@ -298,12 +298,7 @@ namespace samm_web {
                 valor = (valor != "") ? valor.Substring(1) : "";
                 s_insertarConfig("param", "CamposALQ", valor);
 
-                valor = "";
-                foreach (System.Web.UI.WebControls.ListItem item in this.chb_camposSolFormn.Items)
-                    if (item.Selected)
-                        valor += "," + item.Value;
-                valor = (valor != "") ? valor.Substring(1) : "";
-                s_insertarConfig("param", "OcultarCamposSolicitud", valor);
+                s_insertarConfig("param", "OcultarCamposSolicitud", f_str_CBL2String(ref chb_camposSolFormn));
             }
         }
 
